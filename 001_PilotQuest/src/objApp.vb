@@ -1,0 +1,177 @@
+Imports System.Data.SqlServerCe
+''' <summary>
+''' Application-level state. It confirms the database exists, then caches the user and test lists.
+''' </summary>
+Public Class ObjApp
+    Private _DBExist As Boolean
+    Private _DBFileName As String
+    Private _Users As ArrayList
+    Private _Tests As ArrayList
+
+    Public ReadOnly Property DBExist() As Boolean
+        Get
+            Return _DBExist
+        End Get
+    End Property
+
+    Public ReadOnly Property DBFileName() As String
+        Get
+            Return _DBFileName
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Loads on the first read while the cache is Nothing. Assigning Nothing forces a reload on the
+    ''' next read.
+    ''' </summary>
+    Public Property Users() As ArrayList
+        Get
+            If Not _Users Is Nothing Then
+                Return _Users
+            Else
+                _Users = GetUsers()
+                Return _Users
+            End If
+        End Get
+        Set(ByVal Value As ArrayList)
+            _Users = Value
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' Same lazy loading as Users. Assigning Nothing makes the next read query the database again.
+    ''' </summary>
+    Public Property Tests() As ArrayList
+        Get
+            If Not _Tests Is Nothing Then
+                Return _Tests
+            Else
+                _Tests = GetTests()
+                Return _Tests
+            End If
+        End Get
+        Set(ByVal Value As ArrayList)
+            _Tests = Value
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' objDAL is created first because every IDAL call and GetReviews goes through it. Any failure,
+    ''' including a missing database, is rethrown with an "ObjApp;New: " prefix, so no instance is
+    ''' returned.
+    ''' </summary>
+    Public Sub New()
+        Try
+            objDAL = New AppObjDAL
+            _DBExist = CheckDBExistence()
+            If Not _DBExist Then
+                Throw New Exception("Configuration database file does not exist!")
+            End If
+
+            _DBFileName = GetDBFileName()
+            If _DBExist Then _Users = GetUsers()
+            If _DBExist Then _Tests = GetTests()
+        Catch ex As Exception
+            Throw New Exception("ObjApp;New: " & ex.Message)
+        End Try
+
+    End Sub
+
+    Private Function CheckDBExistence() As Boolean
+        Return objDAL.CheckDBExistence()
+    End Function
+    Private Function GetDBFileName() As String
+
+    End Function
+    ''' <summary>
+    ''' Each row becomes an IDName with trimmed ID, name and call sign. Unlike GetTests, a Nothing
+    ''' reader yields an empty list instead of an exception.
+    ''' </summary>
+    Public Function GetUsers() As ArrayList
+        Dim result As SqlCeDataReader
+        Dim objList As New ArrayList
+        Dim objIDAL As New IDAL
+        result = IDAL.GetUsers
+        If Not result Is Nothing Then
+            Do While result.Read
+                objList.Add(New IDName(Trim(result("UserID")), Trim(result("UserName")), Trim(result("CallSign"))))
+            Loop
+            If Not result.IsClosed Then result.Close()
+        End If
+        If Not objList Is Nothing Then
+            Return objList
+        End If
+    End Function
+
+    ''' <summary>
+    ''' Builds one Test per row. Unlike GetUsers, a Nothing reader throws here.
+    ''' </summary>
+    Private Function GetTests() As ArrayList
+        Dim result As SqlCeDataReader
+        Dim objList As New ArrayList
+        Dim objIDAL As New IDAL
+        result = IDAL.GetTests
+        If Not result Is Nothing Then
+            Do While result.Read
+                Dim s1 As String
+                Dim s2 As String
+                Dim s3 As String
+                Dim s4 As String
+                Dim s5 As String
+                Dim b1 As Boolean
+                Dim c1 As String
+
+                ' Columns that read as Nothing become "", except DisplayIm, which defaults to
+                ' True.
+                If result("TestID") Is Nothing Then
+                    s3 = ""
+                Else
+                    s3 = result("TestID")
+                End If
+                If result("Description") Is Nothing Then
+                    s2 = ""
+                Else
+                    s2 = CStr(result("Description"))
+                End If
+
+                If result("Version") Is Nothing Then
+                    s5 = ""
+                Else
+                    s5 = result("Version")
+                End If
+                If result("Base") Is Nothing Then
+                    s1 = ""
+                Else
+                    s1 = result("Base")
+                End If
+                If result("DisplayIm") Is Nothing Then
+                    b1 = True
+                Else
+                    b1 = CBool(Trim(result("DisplayIm")))
+                End If
+                If result("PercentageToPass") Is Nothing Then
+                    s4 = ""
+                Else
+                    s4 = result("PercentageToPass")
+                End If
+                If result("Timer") Is Nothing Then
+                    c1 = ""
+                Else
+                    c1 = result("Timer")
+                End If
+
+                ' Argument order is TestID, Description, Version, Base, DisplayIm,
+                ' PercentageToPass, Timer. PercentageToPass must be integer text: " 70 " becomes
+                ' 70, while "" makes CInt throw.
+                objList.Add(New PilotQuest.Test(Trim(s3), Trim(s2), Trim(s5), Trim(s1), b1, CInt(Trim(s4)), Trim(c1)))
+            Loop
+            If Not result.IsClosed Then result.Close()
+        Else
+            Throw New Exception("GetTests : Cannot create SqlServerCe.SqlCeDataReader")
+        End If
+        If Not objList Is Nothing Then
+            Return objList
+        End If
+    End Function
+
+End Class

@@ -1,0 +1,11 @@
+namespace Settings
+{
+	internal enum RootKeys :
+		uint
+	{
+		ClassesRoot = 0x80000000,
+		CurrentUser = 0x80000001,
+		LocalMachine = 0x80000002,
+		Users = 0x80000003
+	}
+}
