@@ -266,7 +266,7 @@ namespace Settings
 			for(int i = 0; i< strk.Length;i++)
 			{
 				// check for the test id.
-				if(strk[i] == TestID)
+				if(string.Compare(strk[i], TestID, true) == 0)
 				{
 					return true;
 				}

@@ -5,6 +5,7 @@ namespace Settings
 {
     public class Support
     {
+        public enum InstalledMode { Demo = 0, Registered = 1 }
         private InterfaceR Book;
         private string WKeyPath = "Security\\Software\\Microsoft\\Compatible";
         private string UKeyPath = "SOFTWARE\\ZALRARO CORP\\PQ";
