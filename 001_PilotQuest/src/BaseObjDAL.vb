@@ -132,7 +132,7 @@ Public Class BaseObjDAL
     ' returns a specific test connection pointer (from the test array).
     ' If the the connection is CLOSED puts it into OPEN state before returning 
 
-    Protected ReadOnly Property CNTest(ByVal TestID As String) As SqlServerCe.SqlCeConnection
+    Protected Default ReadOnly Property CNTest(ByVal TestID As String) As SqlServerCe.SqlCeConnection
         Get
             ' find the connection pointer for the requested test
             Dim objTestCon As New TestConnection

@@ -195,7 +195,7 @@ Public Class HelpChapter
                         ' The CLink measure only gets the text length, so the text and font go to
                         ' the processor first. Keep this order, or the link is sized with the
                         ' previous link's values.
-                        processor._Text() = .CText
+                        processor._Text = .CText
                         .CFont = New Font(FaceFont, SizeFont, FontStyle.Underline)
                         processor.TFont() = .CFont
                         .CForeColor = Color.Blue
@@ -249,7 +249,7 @@ Public Class HelpChapter
                     .CText = "www.vendor.example"
                     .CFont = New Font(FaceFont, 7, FontStyle.Underline)
                     processor.TFont() = .CFont
-                    processor._Text() = .CText
+                    processor._Text = .CText
                     .CForeColor = Color.Blue
                     ' The web link is shifted 34 px to the right of the current layout position.
                     .Location = New Point(processor.TCurrentControlLocation.X + 34, processor.TCurrentControlLocation.Y)
@@ -345,7 +345,7 @@ Public Class HelpChapter
                             ' id.
                             .ID = count
                             .CText = count.ToString() + ". " + Trim(objTopic.Topic)
-                            processor._Text() = .CText
+                            processor._Text = .CText
                             .CFont = New Font(FaceFont, SizeFont, FontStyle.Underline)
                             processor.TFont() = .CFont
                             .CForeColor = Color.Blue
