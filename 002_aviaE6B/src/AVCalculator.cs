@@ -456,6 +456,14 @@ namespace aviaE6B
 			SSIN=(WSPD*Math.Sin(-ALPHA+RWYrumb+Math.PI))/WSPD1;
 			HDGlevo=Math.Asin(SSIN);
 			HDGtemp=HDGlevo*180/Math.PI;
+			if((-HDGtemp+RCRS)>360)
+			{
+				return -HDGtemp+RCRS-360;
+			}
+			else if((-HDGtemp+RCRS)<0)
+			{
+				return -HDGtemp+RCRS+360;
+			}
 			return -HDGtemp+RCRS;
 		}
 		/// <summary>
@@ -750,6 +758,7 @@ namespace aviaE6B
 									Application.Exit();
 									return;
 								}
+								reg.Dispose();
 							}
 							else
 							{
@@ -772,6 +781,7 @@ namespace aviaE6B
 									Application.Exit();
 									return;
 								}
+								reg.Dispose();
 							}
 							else
 							{
@@ -795,6 +805,7 @@ namespace aviaE6B
 							Application.Exit();
 							return;
 						}
+						reg.Dispose();
 					}
 					else
 					{

@@ -206,6 +206,9 @@ namespace aviaE6B
 			this.dataGrid1.Location = new System.Drawing.Point(8, 120);
 			this.dataGrid1.Size = new System.Drawing.Size(232, 120);
 			this.dataGrid1.Text = "dataGrid1";
+			// UpdateGrid replaces this grid before use. Left out of the tab order, it does not take
+			// the focus when the form shows: Mono's DataGrid fails on losing it with no data source.
+			this.dataGrid1.TabStop = false;
 			
 			// 
 			// ArmForm
@@ -238,6 +241,9 @@ namespace aviaE6B
 		void UpdateGrid()
 		{
 			this.Controls.Remove(this.dataGrid1);
+			// Under Mono a removed grid still follows the position of the list it showed, and fails
+			// when that list has grown or shrunk since; it lets go of the list here.
+			this.dataGrid1.DataSource = null;
 			
 			this.dataGrid1 = new System.Windows.Forms.DataGrid();
 			this.Controls.Add(this.dataGrid1);

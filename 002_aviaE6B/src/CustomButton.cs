@@ -152,8 +152,10 @@ namespace aviaE6B
 			Graphics g = args.Graphics;
 
 			// The background is drawn at its own size from the top-left corner and is not
-			// stretched to fit the control.
-			g.DrawImage(ImageBack, 0, 0);
+			// stretched to fit the control. A set without an image for this state (the down
+			// arrow has no disabled one) draws only the caption.
+			if (ImageBack != null)
+				g.DrawImage(ImageBack, 0, 0);
 
 			// Centres the caption: for a 40x19 button and a caption measuring 22x13, it is drawn
 			// at (9, 3).

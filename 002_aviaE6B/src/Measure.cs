@@ -272,13 +272,13 @@ namespace aviaE6B
 		{
 			get {
 				if (measureUnit != 0) return Math.Round(this.ConvertedVal, 2).ToString();
-				// Rounding to four decimals first lets values just under an hour boundary, such as
-				// 1.99999, show as 02:00:00 instead of 01:59:59.
-				double time = Math.Round(ConvertedVal, 4);
+				// Rounding to whole seconds first lets values such as 1/3 hour or 1.99999 show as
+				// 00:20:00 and 02:00:00 instead of 00:19:59 and 01:59:59.
+				int time = (int)Math.Round(ConvertedVal * 3600);
 				int h, m, s;
-				h = (int) time;
-				m = (int)((time - h) * 60);
-				s = (int)(((time - h) * 60 - m) * 60);
+				h = time / 3600;
+				m = time / 60 % 60;
+				s = time % 60;
 				return String.Format("{0:00}:{1:00}:{2:00}", h, m, s);
 			}
 			set {

@@ -356,6 +356,9 @@ namespace aviaE6B
 			Controls.Add(panel6);
 			Controls.Add(panelmems);
 			Controls.Add(toolBar1);
+			// The device keeps the toolbar at the bottom, under the keypad, on a 240-wide screen.
+			toolBar1.Dock = DockStyle.Bottom;
+			ClientSize = new Size(248, 270 + toolBar1.Height);
 			// Creates rPanel and the function buttons that SetCalculator toggles. This must happen
 			// before any field can be clicked.
 			LoadCalculator();
@@ -376,6 +379,11 @@ namespace aviaE6B
 			mainMenu1.MenuItems.Add(menuItem5);
 			menuItem5.Text = "Clear";
 			menuItem5.Click += new System.EventHandler(this.menuItem5_Click);
+
+			menuItem6 = new System.Windows.Forms.MenuItem();
+			mainMenu1.MenuItems.Add(menuItem6);
+			menuItem6.Text = "Calc";
+			menuItem6.Click += new System.EventHandler(this.menuItem6_Click);
 		}
 
 		/// <summary>
@@ -786,12 +794,26 @@ namespace aviaE6B
 			DisplayFieldValues(-1);
 		}
 		/// <summary>
+		/// Opens the standard calculator. It is made once and only hidden when closed, so its
+		/// memory list stays.
+		/// </summary>
+		private void menuItem6_Click(object sender, System.EventArgs e)
+		{
+			if (calculator == null)
+				calculator = new StandardCalc();
+			calculator.ShowCalc(this);
+		}
+		/// <summary>
 		/// Commits a box's text when it loses focus. Text ending in "-", "." or ":" is treated as
 		/// still being typed and is left unparsed.
 		/// </summary>
 		private void OnValidating(object sender, CancelEventArgs e)
 		{			
 			IndexLabelPanel box = (IndexLabelPanel)sender;
+			// A box of a problem already replaced can lose the focus late; its Index is not a
+			// field of the problem shown now.
+			if (!problemInputs.Contains(box))
+				return;
 
 			if (box.Text != "-" && !box.Text.EndsWith("-") && 
 				!box.Text.EndsWith(".") && !box.Text.EndsWith(":"))

@@ -57,6 +57,7 @@ namespace aviaE6B {
 		////////////////// Código de la ventana /////////////////
 
 
+		[StructLayout(LayoutKind.Sequential)]
 		public class ProcessInfo {
 		/// <summary>
 		/// The four ints match the order of the Win32 PROCESS_INFORMATION structure that

@@ -3,6 +3,7 @@ using System.Drawing;
 using System.IO;
 using System.ComponentModel;
 using System.Windows.Forms;
+using Settings;
 
 namespace aviaE6B
 {
@@ -141,7 +142,7 @@ namespace aviaE6B
 		}
 		private void btnRegister_Click(object sender, System.EventArgs e)
 		{
-			if(ValidateSerialFormat()==true)
+			if(ValidateSerialFormat()==false)
 			{
 				MessageBox.Show("Invalid activation key format!", AppHeaderName);
 				return;
@@ -150,7 +151,7 @@ namespace aviaE6B
 			if((this.LicenseeBox.Text!="") && (this.p1box.Text!="") && (this.p2box.Text!="") && (this.p3box.Text!="") && (this.p4box.Text!=""))
 			{
 				string sn=this.p1box.Text+"-"+this.p2box.Text+"-"+this.p3box.Text+"-"+this.p4box.Text;
-				if (mdev.VS(sn.ToUpper(),"AviaE6B".ToUpper(),this.LicenseeBox.Text.ToUpper(),"1.0".ToUpper()))
+				if (mdev.VS(sn.ToUpper(),"AviaE6B".ToUpper(),this.LicenseeBox.Text.ToUpper(),"1.0".ToUpper())==false)
 				{
 					MessageBox.Show("Invalid ActivationKey !", AppHeaderName);
 					return;
@@ -229,7 +230,7 @@ namespace aviaE6B
 		}
 		private bool ValidateSerialFormat()
 		{
-			if (this.p1box.Text.Length!=4 && this.p2box.Text.Length!=4 && this.p3box.Text.Length!=4 && this.p4box.Text.Length!=4 )
+			if (this.p1box.Text.Length!=4 || this.p2box.Text.Length!=4 || this.p3box.Text.Length!=4 || this.p4box.Text.Length!=4 )
 			{
 				return false;
 			}

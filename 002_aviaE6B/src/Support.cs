@@ -1,5 +1,6 @@
 using System;
 using System.Windows.Forms;
+using Settings;
 
 namespace aviaE6B
 {
@@ -118,6 +119,9 @@ public Support()
 					{
 						Registration f=new Registration();
 						f.ShowDialog();
+						// Disposed at once: under Mono a message box it showed would otherwise lay
+						// out its controls again from the finalizer, after their fonts are gone.
+						f.Dispose();
 					}
 				}
 				return true;
