@@ -135,8 +135,7 @@ namespace CSharpTests
 		{
 			var av = new AVCalculator("", "", "", 0);
 			ProblemForm form = Open(av, "DIST FLN");
-			Enter(form, 0, "120");
-			Enter(form, 1, "01:30:00");
+			Enter(form, 2, "180");
 			TestDevice.Call(form, "calcClick", null, EventArgs.Empty);
 			var km = new IndexedMenuItem(2);
 			av.problems[0].Fields[2].OnChangeMeasure(km, EventArgs.Empty);
@@ -185,8 +184,7 @@ namespace CSharpTests
 		{
 			var av = new AVCalculator("", "", "", 0);
 			ProblemForm form = Open(av, "DIST FLN");
-			Enter(form, 0, "120");
-			Enter(form, 1, "01:30:00");
+			Enter(form, 2, "180");
 			TestDevice.Call(form, "calcClick", null, EventArgs.Empty);
 			TestDevice.Call(form, "MemoryButton_Click", new IndexCustomButton("M", 2), EventArgs.Empty);
 
