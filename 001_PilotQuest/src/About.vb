@@ -19,7 +19,7 @@ Public Class About
     ''' Receives the handles and IDs from CreateProcess. The four fields follow the order of the
     ''' native PROCESS_INFORMATION structure, so they must not be reordered.
     ''' </summary>
-    Public Class ProcessInfo
+    <Runtime.InteropServices.StructLayout(Runtime.InteropServices.LayoutKind.Sequential)> Public Class ProcessInfo
         Public Process As Integer
         Public Thread As Integer
         Public ProcessID As Integer

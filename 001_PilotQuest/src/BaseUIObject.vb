@@ -11,7 +11,7 @@ Public Class BaseUIObject
     ''' Field order must stay as is; it mirrors the native PROCESS_INFORMATION layout (process
     ''' handle, thread handle, process ID, thread ID).
     ''' </summary>
-    Public Class ProcessInfo
+    <Runtime.InteropServices.StructLayout(Runtime.InteropServices.LayoutKind.Sequential)> Public Class ProcessInfo
         Public Process As Integer
         Public Thread As Integer
         Public ProcessID As Integer
@@ -96,7 +96,7 @@ Public Class BaseUIObject
                 If Not splashImage Is Nothing Then
                     splashImage.Dispose()
                 End If
-                splashImage = New Bitmap(pbSplashImage)
+                splashImage = New Bitmap(IO.Path.GetFullPath(pbSplashImage))
                 .Image = splashImage
                 .Size = New Size(240, 320)
             End With
@@ -487,7 +487,7 @@ Public Class BaseUIObject
                 If Not bkImage Is Nothing Then
                     bkImage.Dispose()
                 End If
-                bkImage = New Bitmap(strBKP)
+                bkImage = New Bitmap(IO.Path.GetFullPath(strBKP))
                 .Image = bkImage
                 .Size = New Size(240, 320)
             End With

@@ -74,5 +74,7 @@ Public Class CLinkLabel
 
     Public Sub New()
         Controls.Add(objLabel)
+        ' The label covers the panel, so a click on it is the panel's click.
+        AddHandler objLabel.Click, Sub(sender, e) Me.OnClick(e)
     End Sub
 End Class

@@ -471,6 +471,7 @@ Public Class CustomBox
         Dim fnt As New Font(FontFamily.GenericSerif, 9, FontStyle.Regular)
         Me.Font = fnt
         MyBase.ForeColor = Color.Black
+        SetStyle(ControlStyles.SupportsTransparentBackColor, True)
         MyBase.BackColor = Color.Transparent
         _TextLocation = New Point(0, 0)
         ' No wrapping happens here, so _NumberLines stays 0 and nothing is drawn until ParseText
@@ -485,6 +486,7 @@ Public Class CustomBox
         _Text = t
         Me.Font = New Font("Arial", 9, FontStyle.Regular)
         MyBase.ForeColor = Color.Black
+        SetStyle(ControlStyles.SupportsTransparentBackColor, True)
         MyBase.BackColor = Color.Transparent
         TextLocation = New Point(0, 0)
         ' Setting TextWidth rewraps using _Text and _Font, so both must already be set above.

@@ -168,7 +168,7 @@ Public Class EndTest
                 If Not imgBack Is Nothing Then
                     imgBack.Dispose()
                 End If
-                imgBack = New Bitmap(strFname)
+                imgBack = New Bitmap(IO.Path.GetFullPath(strFname))
                 .Image = imgBack
                 .Size = New System.Drawing.Size(240, 300)
             End With

@@ -19,7 +19,7 @@ Public Class HelpChapter
     ''' This is passed to CreateProcess, which fills it. The field order must follow the native
     ''' PROCESS_INFORMATION layout: process handle, thread handle, process id, thread id.
     ''' </summary>
-    Public Class ProcessInfo
+    <Runtime.InteropServices.StructLayout(Runtime.InteropServices.LayoutKind.Sequential)> Public Class ProcessInfo
         Public Process As Integer
         Public Thread As Integer
         Public ProcessID As Integer

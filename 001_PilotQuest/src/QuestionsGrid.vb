@@ -55,7 +55,7 @@ Public Class QuestionsGrid
                 If SmallImage Is Nothing = False Then
                     SmallImage.Dispose()
                 End If
-                SmallImage = New Bitmap(ImagePath)
+                SmallImage = New Bitmap(IO.Path.GetFullPath(ImagePath))
                 imList.Images.Add(SmallImage)
             End If
         Next

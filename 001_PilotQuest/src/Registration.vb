@@ -74,7 +74,7 @@ Public Class Registration
     sImagePath = strBaseAImgPath & "PQReg.jpg"
 
     If (System.IO.File.Exists(sImagePath)) Then
-      PictureBox1.Image = New Bitmap(sImagePath)
+      PictureBox1.Image = New Bitmap(IO.Path.GetFullPath(sImagePath))
       PictureBox1.Size = New Size(240, 300)
     End If
   End Sub

@@ -65,9 +65,8 @@ Module Start
             Dim Sources As String() = Directory.GetFiles(strUDocumentsDir, "*.sdf")
             If Not Sources Is Nothing AndAlso Sources.Length > 0 Then
                 strValue1 = Sources(0)
-                ' File name without its 4-character ".sdf" extension. Example: "\A\Q2.sdf" has
-                ' length 9 with the last "\" at index 2, so 9 - 1 - 2 - 4 = 2 characters, "Q2".
-                Common.UTest = strValue1.Substring(((strValue1.LastIndexOf("\")) + 1), (strValue1.Length - 1 - strValue1.LastIndexOf("\")) - 4)
+                ' File name without its ".sdf" extension. Example: "\A\Q2.sdf" gives "Q2".
+                Common.UTest = Path.GetFileNameWithoutExtension(strValue1)
                 'Test if Data is updated with a new database
                 If File.Exists(strUDocumentsDir & "\" & Common.UTest & ".sdf") Then
                     Common.SQL_CE_PQDB = CurrentDir & "\Updates\" & Common.UTest & ".sdf"
@@ -127,7 +126,7 @@ Module Start
                         ' is copied.
                         If Sources.Length() = 1 Then
                             ' File name including its extension.
-                            Dim strNameFile As String = Sources(0).Substring(((Sources(0).LastIndexOf("\")) + 1), (Sources(0).Length - 1 - Sources(0).LastIndexOf("\")))
+                            Dim strNameFile As String = Path.GetFileName(Sources(0))
                             If Not Directory.Exists(Common.BaseDir & "\Updates") Then
                                 Directory.CreateDirectory(Common.BaseDir & "\Updates")
                             End If
@@ -138,7 +137,7 @@ Module Start
                                     Directory.CreateDirectory(Common.BaseDir & "\Updates\TImg")
                                 End If
                                 For Each st As String In Sources
-                                    strNameFile = st.Substring(((st.LastIndexOf("\")) + 1), (st.Length - 1 - st.LastIndexOf("\")))
+                                    strNameFile = Path.GetFileName(st)
                                     File.Copy(st, Common.BaseDir & "\Updates\TImg\" & strNameFile, True)
                                 Next
                             End If
@@ -155,7 +154,7 @@ Module Start
                 If Directory.Exists(appInstallDirUpdate & "\Data") Then
                     Dim Sources As String() = Directory.GetFiles(appInstallDirUpdate & "\Data", "*.sdf")
                     If Sources.Length() = 1 Then
-                        Dim strNameFile As String = Sources(0).Substring(((Sources(0).LastIndexOf("\")) + 1), (Sources(0).Length - 1 - Sources(0).LastIndexOf("\")))
+                        Dim strNameFile As String = Path.GetFileName(Sources(0))
                         If Not Directory.Exists(Common.BaseDir & "\Data") Then
                             Directory.CreateDirectory(Common.BaseDir & "\Data")
                         End If
@@ -178,7 +177,7 @@ Module Start
                             End If
                             For Each st As String In Sources
                                 Dim strNameFile As String = st
-                                strNameFile = strNameFile.Substring((strNameFile.LastIndexOf("\")) + 1, (strNameFile.Length - 1 - strNameFile.LastIndexOf("\")))
+                                strNameFile = Path.GetFileName(strNameFile)
                                 File.Copy(st, Common.BaseDir & "\TImg\PQ_Trial\" & strNameFile, True)
                             Next
                         End If

@@ -48,7 +48,7 @@ Public Class TSettings
             If Not objImage Is Nothing Then
                 objImage.Dispose()
             End If
-            objImage = New Bitmap(imgPath)
+            objImage = New Bitmap(IO.Path.GetFullPath(imgPath))
             ImageList1.Images.Add(objImage)
         End If
 

@@ -20,7 +20,7 @@ Public Class TestScore
             If Not IsNothing(myImage) Then
                 myImage.Dispose()
             End If
-            myImage = New Bitmap(ImagePath)
+            myImage = New Bitmap(IO.Path.GetFullPath(ImagePath))
             ImageList1.Images.Add(myImage)
         End If
     End Sub

@@ -80,7 +80,7 @@ Public Class TestView
                 If Not TmpImg Is Nothing Then
                     TmpImg.Dispose()
                 End If
-                TmpImg = New Bitmap(PathToImg)
+                TmpImg = New Bitmap(IO.Path.GetFullPath(PathToImg))
                 Try
                     imlToolBarViewTest.Images.Add(TmpImg)
                 Catch
@@ -330,7 +330,7 @@ Public Class TestView
                     Dim objPictureBox As New PictureBox()
                     With objPictureBox
                         Dim tmpImage As Image
-                        tmpImage = New Bitmap(FullImgName)
+                        tmpImage = New Bitmap(IO.Path.GetFullPath(FullImgName))
 
                         ' Kept so ReleaseJunkImages can dispose the bitmap when the next question
                         ' is drawn or the form closes.
@@ -485,7 +485,7 @@ Public Class TestView
                         Dim objPictureBox As New PictureBox()
                         With objPictureBox
                             Dim tmpImage As Image
-                            tmpImage = New Bitmap(FullImgName)
+                            tmpImage = New Bitmap(IO.Path.GetFullPath(FullImgName))
 
                             Me.ArrayOfJunkImages.Add(tmpImage)
 
@@ -1312,7 +1312,7 @@ Public Class TestView
     '*************************************************************
 
     ' This class is needed to obtain a PROCESS_INFORMATION object from the CreateProcess function
-    Public Class ProcessInfo
+    <Runtime.InteropServices.StructLayout(Runtime.InteropServices.LayoutKind.Sequential)> Public Class ProcessInfo
         ''' <summary>
         ''' The field order follows the Win32 PROCESS_INFORMATION layout (process handle, thread
         ''' handle, process ID, thread ID) and must not change.

@@ -33,7 +33,7 @@ Public Class Tests
         Dim img As Image
         If IO.File.Exists(fName) Then
             If Not img Is Nothing Then img.Dispose()
-            img = New Bitmap(fName)
+            img = New Bitmap(IO.Path.GetFullPath(fName))
             Try
                 If Not ImageList1 Is Nothing Then
                     ImageList1.Images.Add(img)

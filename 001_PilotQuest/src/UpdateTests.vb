@@ -421,7 +421,7 @@ Public Class UpdateTests
                 If Not PictureBox1.Image Is Nothing Then
                     PictureBox1.Image.Dispose()
                 End If
-                Me.PictureBox1.Image = New Bitmap(stPath)
+                Me.PictureBox1.Image = New Bitmap(IO.Path.GetFullPath(stPath))
                 Me.PictureBox1.Size = New Size(240, 300)
             End With
         End If

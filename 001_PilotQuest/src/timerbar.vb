@@ -64,7 +64,7 @@ Public Class TimerBar
 
         ' The Bitmap constructor throws if the clock file is missing, so the strip cannot be
         ' created without it.
-        im = New Bitmap(strBaseAImgPath & strImClock)
+        im = New Bitmap(IO.Path.GetFullPath(strBaseAImgPath & strImClock))
         objPictBoxClock.Image = im
         objPictBoxClock.Location = New Point(170, 2)
         objPictBoxClock.Size = New System.Drawing.Size(13, 13)

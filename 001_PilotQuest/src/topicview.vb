@@ -35,7 +35,7 @@ Public Class TopicView
                 If Not itmImage Is Nothing Then
                     itmImage.Dispose()
                 End If
-                itmImage = New Bitmap(strFileName)
+                itmImage = New Bitmap(IO.Path.GetFullPath(strFileName))
                 Try
                     Me.imlToolBarViewTopic.Images.Add(itmImage)
                 Catch

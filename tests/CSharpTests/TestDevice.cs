@@ -23,13 +23,14 @@ namespace CSharpTests
 		public static List<string> Answering(DialogResult answer, Action action)
 		{
 			var texts = new List<string>();
+			var answered = new HashSet<Form>();
 			var timer = new Timer { Interval = 50 };
 			timer.Tick += (s, e) =>
 			{
 				foreach (Form f in new List<Form>(Application.OpenForms.Cast()))
 				{
 					FieldInfo text = f.GetType().GetField("msgbox_text", BindingFlags.NonPublic | BindingFlags.Instance);
-					if (text == null) continue;
+					if (text == null || !answered.Add(f)) continue;
 					texts.Add((string)text.GetValue(f));
 					f.DialogResult = answer;
 				}

@@ -14,20 +14,20 @@ Public Class DataLayerTests
 
     <Fact>
     Public Sub Users_AddedUserBecomesTheDefault()
-        Assert.Equal("Default", dal.GetDefaultUser())
+        Assert.Equal("Pilot", dal.GetDefaultUser())
         Assert.True(dal.AddUser("Jane Doe", "JD"))
         Assert.True(dal.UserExists("jd"))
 
         Assert.True(dal.SetDefaultUser(2))
 
         Assert.Equal("JD", dal.GetDefaultUser())
-        Assert.False(dal.IsDefaultUser("Default"))
+        Assert.False(dal.IsDefaultUser("Pilot"))
         Dim dr = dal.GetUsers()
         Dim names As New List(Of String)
         While dr.Read()
             names.Add(dr(2))
         End While
-        Assert.Equal({"Default", "JD"}, names)
+        Assert.Equal({"Pilot", "JD"}, names)
     End Sub
 
     <Fact>

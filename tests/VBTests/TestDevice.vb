@@ -17,14 +17,18 @@ Module TestDevice
     End Sub
 
     ''' <summary>
-    ''' Lays the program's folder out in a new temporary folder (Data holding a copy of the
-    ''' shipped databases) and points the program's paths at it, as Start does.
+    ''' Lays the program's folder out in a new temporary folder (copies of the shipped databases
+    ''' and pictures) and points the program's paths at it, as Start does.
     ''' </summary>
     Public Function UseFreshData() As String
         Dim dir As String = Path.Combine(Path.GetTempPath(), "pq-" & Guid.NewGuid().ToString("N"))
-        Directory.CreateDirectory(Path.Combine(dir, "Data"))
-        For Each f As String In Directory.GetFiles(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Data"), "*.sdf")
-            File.Copy(f, Path.Combine(dir, "Data", Path.GetFileName(f)))
+        Dim output As String = Path.GetDirectoryName(Assembly.GetExecutingAssembly().Location) & Path.DirectorySeparatorChar
+        For Each f As String In Directory.GetFiles(output, "*", SearchOption.AllDirectories)
+            Dim name As String = f.Substring(output.Length)
+            If name.StartsWith("Data") Or name.StartsWith("AImg") Or name.StartsWith("TImg") Then
+                Directory.CreateDirectory(Path.GetDirectoryName(Path.Combine(dir, name)))
+                File.Copy(f, Path.Combine(dir, name))
+            End If
         Next
         PilotQuest.Common.BaseDir = dir
         PilotQuest.Common.strBaseAImgPath = dir & "\AImg\"
@@ -38,11 +42,12 @@ Module TestDevice
     ''' <summary>Runs action, answering each message box with answer; returns their texts.</summary>
     Public Function Answering(ByVal answer As DialogResult, ByVal action As Action) As List(Of String)
         Dim texts As New List(Of String)
+        Dim answered As New HashSet(Of Form)
         Dim timer As New Timer With {.Interval = 50}
         AddHandler timer.Tick, Sub()
                                    For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
                                        Dim text As FieldInfo = f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
-                                       If text Is Nothing Then Continue For
+                                       If text Is Nothing OrElse Not answered.Add(f) Then Continue For
                                        texts.Add(CStr(text.GetValue(f)))
                                        f.DialogResult = answer
                                    Next
@@ -55,6 +60,24 @@ Module TestDevice
         End Try
         Return texts
     End Function
+
+    ''' <summary>
+    ''' Runs action on a thread of its own, as the program's one UI thread: a path that ends in
+    ''' Application.Exit stops that thread's message loops for good.
+    ''' </summary>
+    Public Sub OnOwnThread(ByVal action As Action)
+        Dim failure As Exception = Nothing
+        Dim ui As New Threading.Thread(Sub()
+                                           Try
+                                               action()
+                                           Catch ex As Exception
+                                               failure = ex
+                                           End Try
+                                       End Sub)
+        ui.Start()
+        ui.Join()
+        If failure IsNot Nothing Then Throw New Exception(failure.Message, failure)
+    End Sub
 
     Public Function CallPrivate(ByVal target As Object, ByVal method As String, ParamArray args() As Object) As Object
         Return target.GetType().GetMethod(method, BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).Invoke(target, args)

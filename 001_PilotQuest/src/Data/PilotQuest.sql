@@ -20,7 +20,7 @@ CREATE TABLE HelpContent(ID INTEGER NOT NULL PRIMARY KEY, Topic TEXT NOT NULL CO
   Content TEXT NOT NULL COLLATE NOCASE, ChapterID INTEGER NOT NULL);
 CREATE TABLE HelpIndex(FormID TEXT NOT NULL COLLATE NOCASE, HelpTopicID INTEGER NOT NULL);
 
-INSERT INTO Users VALUES(1, 'Default', 'Default', 'true');
+INSERT INTO Users VALUES(1, 'Pilot', 'Pilot', 'true');
 INSERT INTO MasterTests VALUES(1, 'PQ_Trial', 'Private Pilot Trial', '1.0', '', 'True', 70, '00:30:00');
 INSERT INTO Config VALUES(0, 'Tahoma', 9);
 
