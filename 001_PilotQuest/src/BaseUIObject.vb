@@ -310,6 +310,7 @@ Public Class BaseUIObject
     Private Sub EndOfQuestions() Handles objFrmTest.EndOfQuestions
         If objViewOption.ShowCorrectAnswerOnly Then
             If MessageBox.Show("You have reached the end of the test. Do you want to close it?", AppHeaderName, MessageBoxButtons.YesNo, MessageBoxIcon.None, MessageBoxDefaultButton.Button1) = DialogResult.Yes Then
+                Me.Show()
                 objFrmTest.Close()
                 ' Clearing the shared view options and test marks that no test is running.
                 objViewOption = Nothing

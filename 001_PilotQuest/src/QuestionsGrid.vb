@@ -56,7 +56,7 @@ Public Class QuestionsGrid
                     SmallImage.Dispose()
                 End If
                 SmallImage = New Bitmap(IO.Path.GetFullPath(ImagePath))
-                imList.Images.Add(SmallImage)
+                imList.Images.Add(New Bitmap(SmallImage)) ' a copy: Mono's ImageList reads the image only when drawn, after the loop disposed it
             End If
         Next
 

@@ -342,7 +342,7 @@ Public Class Test
                 End If
             Next
 
-            If (Not lstTmp Is Nothing) AndAlso (lstTmp.Count > 1) Then
+            If (Not lstTmp Is Nothing) AndAlso (lstTmp.Count > 0) Then
                 _QuestStatusList.Clear()
                 _QuestStatusList = lstTmp
             End If
@@ -423,7 +423,7 @@ Public Class Test
 
                 ' If building the Question fails, the message is shown and Nothing is returned.
                 Try
-                    objQ = New Question(drRS("QuestID"), drRS("TestID"), drRS("CatID"), drRS("Overview"), drRS("Img"), drRS("mImg"), CInt(drRS("Ord")), drRS("SMKCode"), CFRTitle, SMK, SMKTitle)
+                    objQ = New Question(drRS("QuestID"), drRS("TestID"), drRS("CatID"), drRS("Overview"), drRS("Img"), drRS("mImg"), CInt(drRS("Ord")), drRS("SMKCode"), SMKTitle, SMK, CFRTitle)
                 Catch ex As Exception
                     MessageBox.Show(ex.Message)
                 End Try
@@ -494,6 +494,8 @@ Public Class Test
             Else
                 boolFlag = False
             End If
+        Else
+            boolFlag = False
         End If
         IsQuestionAnswersCorrect = boolFlag
     End Function

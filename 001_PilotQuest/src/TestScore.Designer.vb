@@ -42,6 +42,7 @@ Partial Class TestScore
         Me.MenuItem2.Text = "Save Results"
         Me.MenuItem4.Text = "-"
         Me.MenuItem3.Text = "Close Test"
+        Me.tbarTestScore.Dock = System.Windows.Forms.DockStyle.Bottom
         Me.Controls.Add(Me.tbarTestScore)
         Me.Menu = Me.MainMenu1
         Me.Text = "PQ 1.0"

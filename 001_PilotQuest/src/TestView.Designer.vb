@@ -142,6 +142,7 @@ Partial Class TestView
         '
         'TestView
         '
+        Me.TBView.Dock = System.Windows.Forms.DockStyle.Bottom
         Me.Controls.Add(Me.TBView)
         Me.Text = "PQ 1.0"
 

@@ -82,7 +82,7 @@ Public Class TestView
                 End If
                 TmpImg = New Bitmap(IO.Path.GetFullPath(PathToImg))
                 Try
-                    imlToolBarViewTest.Images.Add(TmpImg)
+                    imlToolBarViewTest.Images.Add(New Bitmap(TmpImg)) ' a copy: Mono's ImageList reads the image only when drawn, after the loop disposed it
                 Catch
                 End Try 'Cannot load images
             End If
@@ -1393,8 +1393,9 @@ Public Class TestView
 
     Private Sub ReleaseControlResources()
         Dim tmpObject As Control
-        ' Disposes each control. The caller clears the collection afterwards.
-        For Each tmpObject In Me.objPanel.Controls
+        ' Disposes each control, going through a copy because a disposed control leaves the
+        ' collection. The caller clears the collection afterwards.
+        For Each tmpObject In New ArrayList(Me.objPanel.Controls)
             If tmpObject IsNot Nothing Then
                 tmpObject.Dispose()
             End If

@@ -37,7 +37,7 @@ Public Class TopicView
                 End If
                 itmImage = New Bitmap(IO.Path.GetFullPath(strFileName))
                 Try
-                    Me.imlToolBarViewTopic.Images.Add(itmImage)
+                    Me.imlToolBarViewTopic.Images.Add(New Bitmap(itmImage)) ' a copy: Mono's ImageList reads the image only when drawn, after the loop disposed it
                 Catch
                 End Try
             End If
