@@ -15,12 +15,13 @@ Public Class StartTests
         trial.Close()
     End Sub
 
-    Private Function LoadMenu() As List(Of String)
+    Private Function LoadMenu(Optional ByVal thenDo As Action(Of BaseUIObject) = Nothing) As List(Of String)
         Dim shown As List(Of String) = Nothing
         TestDevice.OnOwnThread(Sub()
                                    Dim menu As New BaseUIObject
                                    Assert.Equal("Pilot", CurrentUser.CallSign)
                                    shown = TestDevice.Answering(DialogResult.No, Sub() menu.Show())
+                                   If thenDo IsNot Nothing Then thenDo(menu)
                                    menu.Close()
                                End Sub)
         Return shown
@@ -37,6 +38,26 @@ Public Class StartTests
         Registry.LocalMachine.DeleteSubKeyTree("SOFTWARE\ZALRARO CORP\PQ\Tests\PQ_Trial")
 
         Assert.Equal({"Day 1 from the 30 days trial period. Register now?", "Test error(2)! Pilot Quest will now close!"}, LoadMenu())
+    End Sub
+
+    <Fact>
+    Public Sub LearningEnd_ClosesTheTestAndShowsTheMenuAgain()
+        LoadMenu(Sub(menu)
+                     Dim trial As Test = CType(PilotQuest.Common._objApp.Tests(0), Test)
+                     objTest = New Test(trial.TestID, 1, False, "All", "", True, 70, trial.ElapseTime)
+                     objViewOption = New ViewOption(True, False, True, False)
+                     Dim view As New TestView(False)
+                     menu.GetType().GetProperty("objFrmTest", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(menu, view)
+                     view.Show()
+                     menu.Hide()
+
+                     Dim shown = TestDevice.Answering(DialogResult.Yes, Sub() TestDevice.CallPrivate(menu, "EndOfQuestions"))
+
+                     Assert.Equal({"You have reached the end of the test. Do you want to close it?"}, shown)
+                     Assert.True(menu.Visible)
+                     Assert.True(view.IsDisposed)
+                     Assert.Null(objTest)
+                 End Sub)
     End Sub
 
 End Class

@@ -1,0 +1,89 @@
+''' <summary>
+''' Taking the shipped trial test: drawing the questions, answering them, grading and saving, as
+''' TestOptions, TestView and TestScore join Test and QStatus.
+''' </summary>
+<Collection("registry")>
+Public Class TestTakingTests
+
+    Public Sub New()
+        TestDevice.UseFreshData()
+        PilotQuest.Common._objApp = New ObjApp
+    End Sub
+
+    ' The Test that TestOptions builds for the trial: the user, random order, number of questions.
+    Private Shared Function StartTrial(ByVal Randomized As Boolean, ByVal Count As String) As Test
+        Dim trial As Test = CType(PilotQuest.Common._objApp.Tests(0), Test)
+        PilotQuest.Common.objTest = New Test(trial.TestID, 1, Randomized, Count, trial.Base, trial.DisplayImgs, trial.PercentageToPass, trial.ElapseTime)
+        Return PilotQuest.Common.objTest
+    End Function
+
+    ' Shows each question as TestView does and picks the given answers (none skips it).
+    Private Shared Sub Answer(ByVal test As Test, ByVal picks As Dictionary(Of Integer, Integer()))
+        For Each status As QStatus In test.QuestStatusList
+            test.GetQuestion(status.QuestID)
+            If picks.ContainsKey(status.QuestID) Then
+                For Each ansID As Integer In picks(status.QuestID)
+                    status.SelectedAnswerIDsList.Add(ansID, ansID)
+                Next
+            End If
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub TrialTest_IsGradedPerCategoryAndSavedToHistory()
+        Dim test As Test = StartTrial(False, "60")
+        Assert.Equal("8", test.NumberOfQuestions)
+        ' Six right, question 4 wrong, question 7 skipped.
+        Answer(test, New Dictionary(Of Integer, Integer()) From {{1, {1}}, {2, {5, 6}}, {3, {9}}, {4, {13}}, {5, {15, 16}}, {6, {19}}, {8, {26}}})
+
+        Assert.Equal(75, test.OverallTestPercentage)
+        Assert.True(test.TestStatus)
+        Assert.Equal({100, 50, 66}, {test.ComputeCategoryGrade(1), test.ComputeCategoryGrade(2), test.ComputeCategoryGrade(3)})
+
+        Dim score As New TestScore
+        score.Show()
+        Assert.Equal({"Test results saved!"}, TestDevice.Answering(DialogResult.OK, Sub() TestDevice.CallPrivate(score, "MenuItem2_Click", Nothing, EventArgs.Empty)))
+        score.Close()
+        Dim saved As ObjHistory = PilotQuest.Common.objDAL.GetTestsByUserID("PQ_Trial", 1)(0)
+        Assert.Equal(75, saved.Percentage)
+        Assert.True(saved.Completed)
+        Assert.Equal({"1:3:100", "2:2:50", "3:3:66"}, saved.Reviews.Cast(Of ObjReview).Select(Function(r) r.CatID & ":" & r.NoQuest & ":" & r.Percentage))
+    End Sub
+
+    <Fact>
+    Public Sub Answer_IsRightOnlyWithExactlyTheCorrectPicks()
+        Dim test As Test = StartTrial(False, "All")
+        test.Counter = 1
+        Dim lights As QStatus = test.QuestStatusList(1)
+        test.GetQuestion(lights.QuestID)
+
+        lights.SelectedAnswerIDsList.Add(5, 5)
+        Assert.False(test.IsQuestionAnswersCorrect())
+        lights.SelectedAnswerIDsList.Add(7, 7)
+        Assert.False(test.IsQuestionAnswersCorrect())
+        lights.SelectedAnswerIDsList.Remove(7)
+        lights.SelectedAnswerIDsList.Add(6, 6)
+        Assert.True(test.IsQuestionAnswersCorrect())
+        ' One right of eight; the questions never shown count as wrong.
+        Assert.Equal(12, test.OverallTestPercentage)
+        Assert.False(test.TestStatus)
+    End Sub
+
+    <Fact>
+    Public Sub Selection_KeepsTheDrawnQuestionsUpToThoseThereAre()
+        Dim one As Test = StartTrial(True, "1")
+        Assert.Equal(1, one.QuestStatusList.Count)
+        Assert.Equal("1", one.NumberOfQuestions)
+
+        Dim all As Test = StartTrial(True, "30")
+        Assert.Equal("8", all.NumberOfQuestions)
+        Assert.Equal({1, 2, 3, 4, 5, 6, 7, 8}, all.QuestStatusList.Cast(Of QStatus).Select(Function(q) q.QuestID).OrderBy(Function(id) id))
+    End Sub
+
+    <Fact>
+    Public Sub Question_CarriesItsCodesWithTheirOwnDescriptions()
+        Dim question As Question = StartTrial(False, "All").GetQuestionByID(6)
+        Assert.Equal({"SMK05", "Time, speed and distance", "CFR-C", "Flight planning"}, {question.SMKCode, question.SMKDescription, question.CFRCode, question.CFRDescription})
+    End Sub
+
+End Class
