@@ -77,9 +77,6 @@ Public Class TestView
         For Each Btn In ToolBarBtnsList
             PathToImg = strBaseAImgPath + Btn
             If File.Exists(PathToImg) Then
-                If Not TmpImg Is Nothing Then
-                    TmpImg.Dispose()
-                End If
                 TmpImg = New Bitmap(IO.Path.GetFullPath(PathToImg))
                 Try
                     imlToolBarViewTest.Images.Add(TmpImg)
