@@ -46,9 +46,9 @@ Public Class Registration
 
     If (LicenseeBox.Text <> "" And p1box.Text <> "" And p2box.Text <> "" And p3box.Text <> "" And p4box.Text <> "") Then
       SerialNumber = p1box.Text & "-" & p2box.Text & "-" & p3box.Text & "-" & p4box.Text
-      ' A True result from VS is treated as a rejected key; only False stores the data. Every
+      ' A False result from VS is a rejected key; only a key VS accepts stores the data. Every
       ' argument is upper-cased, so "ab12" and "AB12" verify the same way.
-      If (mdev.VS(SerialNumber.ToUpper, "PilotQuest".ToUpper, LicenseeBox.Text.ToUpper, "1.0".ToUpper) = True) Then
+      If (mdev.VS(SerialNumber.ToUpper, "PilotQuest".ToUpper, LicenseeBox.Text.ToUpper, "1.0".ToUpper) = False) Then
         'incorrect serial number
         MessageBox.Show("Invalid ActivationKey!", AppHeaderName)
         Exit Sub

@@ -87,6 +87,8 @@ Public Class UpdateTests
             End If
 
         End If
+        ' Each refusal above has called Application.Exit and disposed the form: nothing is installed.
+        If Me.IsDisposed Then Exit Sub
 
         Dim AlTestUpdate As New ArrayList()
         Dim AlTest As New ArrayList()

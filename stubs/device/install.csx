@@ -5,7 +5,8 @@
 using System.IO;
 using Microsoft.Win32;
 
-string pq = Path.GetFullPath("001_PilotQuest/src/bin/Debug/net48");
+// A device records its folders with "\" (PilotQuest's SetUpdates splits them there).
+string pq = Path.GetFullPath("001_PilotQuest/src/bin/Debug/net48").Replace('/', '\\');
 string e6b = Path.GetFullPath("002_aviaE6B/src/bin/Debug/net48");
 
 // On a device this key is always there; both programs' first runs read it.
