@@ -77,6 +77,9 @@ Public Class TestView
         For Each Btn In ToolBarBtnsList
             PathToImg = strBaseAImgPath + Btn
             If File.Exists(PathToImg) Then
+                If Not TmpImg Is Nothing Then
+                    TmpImg.Dispose()
+                End If
                 TmpImg = New Bitmap(IO.Path.GetFullPath(PathToImg))
                 Try
                     imlToolBarViewTest.Images.Add(New Bitmap(TmpImg)) ' a copy: Mono's ImageList reads the image only when drawn, after the loop disposed it
