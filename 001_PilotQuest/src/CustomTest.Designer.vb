@@ -58,6 +58,7 @@ Partial Class CustomTest
         '
         'cmbTests
         '
+        Me.cmbTests.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
         Me.cmbTests.Location = New System.Drawing.Point(16, 8)
         Me.cmbTests.Size = New System.Drawing.Size(208, 22)
         '

@@ -69,9 +69,9 @@ Public Class CustomTest
     End Sub
 
     Private Sub txtTestName_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtTestName.Click, txtTestName.GotFocus
-        ' Clears the field only while it still holds the exact suggestion built from Base. Edited
+        ' Clears the field only while it still holds the exact suggestion built from TestID. Edited
         ' text is kept.
-        If Not Common.objTest Is Nothing AndAlso Trim(txtTestName.Text) = "CustomTest " + Common.objTest.Base + "/C" Then txtTestName.Text = ""
+        If Not Common.objTest Is Nothing AndAlso Trim(txtTestName.Text) = "CustomTest " + Common.objTest.TestID + "/C" Then txtTestName.Text = ""
     End Sub
 
     Private Sub LoadCategories()
@@ -97,7 +97,7 @@ Public Class CustomTest
     End Sub
 
     Private Sub btnCreate_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnCreate.Click
-        If Not StrComp(Convert.ToString(Me.cmbTests.SelectedValue), "Comment") = 0 Then
+        If Not StrComp(Convert.ToString(Me.cmbTests.SelectedValue), "0") = 0 Then
             If Me.lstbCategory.SelectedIndex <> -1 Then
                 If Not StrComp(Trim(Me.txtTestName.Text), "") = 0 Then
 

@@ -140,7 +140,7 @@ Partial Class TSettings
         'Label8
         '
         Me.Label8.Location = New System.Drawing.Point(32, 96)
-        Me.Label8.Size = New System.Drawing.Size(40, 16)
+        Me.Label8.Size = New System.Drawing.Size(40, 17)
         Me.Label8.Text = "Font:"
         '
         'FontBox
@@ -149,13 +149,14 @@ Partial Class TSettings
         Me.FontBox.Items.Add("Tahoma")
         Me.FontBox.Items.Add("Times New Roman")
         Me.FontBox.Items.Add("Verdana")
+        Me.FontBox.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
         Me.FontBox.Location = New System.Drawing.Point(80, 96)
         Me.FontBox.Size = New System.Drawing.Size(144, 22)
         '
         'Label9
         '
         Me.Label9.Location = New System.Drawing.Point(32, 128)
-        Me.Label9.Size = New System.Drawing.Size(48, 16)
+        Me.Label9.Size = New System.Drawing.Size(48, 17)
         Me.Label9.Text = "Size:"
         '
         'SizeBox
@@ -165,6 +166,7 @@ Partial Class TSettings
         Me.SizeBox.Items.Add("10")
         Me.SizeBox.Items.Add("11")
         Me.SizeBox.Items.Add("12")
+        Me.SizeBox.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
         Me.SizeBox.Location = New System.Drawing.Point(80, 128)
         Me.SizeBox.Size = New System.Drawing.Size(40, 22)
         '
@@ -181,7 +183,7 @@ Partial Class TSettings
         'Label1
         '
         Me.Label1.Location = New System.Drawing.Point(8, 135)
-        Me.Label1.Size = New System.Drawing.Size(40, 16)
+        Me.Label1.Size = New System.Drawing.Size(40, 17)
         Me.Label1.Text = "Users:"
         '
         'lblUdefault
@@ -220,13 +222,13 @@ Partial Class TSettings
         'Label12
         '
         Me.Label12.Location = New System.Drawing.Point(8, 32)
-        Me.Label12.Size = New System.Drawing.Size(64, 16)
+        Me.Label12.Size = New System.Drawing.Size(64, 17)
         Me.Label12.Text = "Nickname:"
         '
         'Label11
         '
         Me.Label11.Location = New System.Drawing.Point(8, 8)
-        Me.Label11.Size = New System.Drawing.Size(64, 16)
+        Me.Label11.Size = New System.Drawing.Size(64, 17)
         Me.Label11.Text = "Username:"
         '
         'listUusers
@@ -260,6 +262,7 @@ Partial Class TSettings
         Me.cmbPercentage.Items.Add("90")
         Me.cmbPercentage.Items.Add("95")
         Me.cmbPercentage.Items.Add("100")
+        Me.cmbPercentage.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
         Me.cmbPercentage.Location = New System.Drawing.Point(136, 104)
         Me.cmbPercentage.Size = New System.Drawing.Size(72, 24)
         '
@@ -267,7 +270,7 @@ Partial Class TSettings
         '
         Me.lblPercentage.Font = New System.Drawing.Font("Tahoma", 9.75!, System.Drawing.FontStyle.Regular)
         Me.lblPercentage.Location = New System.Drawing.Point(24, 104)
-        Me.lblPercentage.Size = New System.Drawing.Size(120, 16)
+        Me.lblPercentage.Size = New System.Drawing.Size(120, 17)
         Me.lblPercentage.Text = "Minim to pass(%):"
         '
         'ckbDisplayImgs
@@ -281,7 +284,7 @@ Partial Class TSettings
         '
         Me.Label4.Font = New System.Drawing.Font("Tahoma", 9.75!, System.Drawing.FontStyle.Regular)
         Me.Label4.Location = New System.Drawing.Point(24, 128)
-        Me.Label4.Size = New System.Drawing.Size(100, 16)
+        Me.Label4.Size = New System.Drawing.Size(100, 17)
         Me.Label4.Text = "Set timer value: "
         '
         'cmbTimerValue
@@ -293,11 +296,13 @@ Partial Class TSettings
         Me.cmbTimerValue.Items.Add("02:00:00")
         Me.cmbTimerValue.Items.Add("02:30:00")
         Me.cmbTimerValue.Items.Add("03:00:00")
+        Me.cmbTimerValue.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
         Me.cmbTimerValue.Location = New System.Drawing.Point(136, 128)
         Me.cmbTimerValue.Size = New System.Drawing.Size(72, 24)
         '
         'cmbTests
         '
+        Me.cmbTests.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
         Me.cmbTests.Location = New System.Drawing.Point(24, 48)
         Me.cmbTests.Size = New System.Drawing.Size(184, 22)
         '
@@ -354,6 +359,7 @@ Partial Class TSettings
         '
         'cmbRUsers
         '
+        Me.cmbRUsers.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
         Me.cmbRUsers.Location = New System.Drawing.Point(32, 40)
         Me.cmbRUsers.Size = New System.Drawing.Size(168, 22)
         '
@@ -401,6 +407,7 @@ Partial Class TSettings
         'ToolBar1
         '
         Me.ToolBar1.Buttons.Add(Me.ToolBarBtnHelp)
+        Me.ToolBar1.Dock = System.Windows.Forms.DockStyle.Bottom
         '
         'ImageList1
         '
@@ -412,7 +419,7 @@ Partial Class TSettings
         '
         'TSettings
         '
-        Me.ClientSize = New System.Drawing.Size(266, 264)
+        Me.ClientSize = New System.Drawing.Size(266, 298)
         Me.Controls.Add(Me.tbcSettings)
         Me.Controls.Add(Me.ToolBar1)
         Me.Text = "PQ 1.0"

@@ -319,6 +319,8 @@ Public Class TSettings
     Private Sub frmSettings_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' Check if there is no database and load tab Admin with specific instructions
         CheckDBExistence()
+        ' The General tab is selected from the start, so SelectedIndexChanged does not load it.
+        If Me.tbcSettings.SelectedIndex = 0 Then LoadLayout()
 
         'Verify the caller if different from "Admin" then show the Users tab
         If SelectUser = True Then
@@ -370,7 +372,8 @@ Public Class TSettings
         End With
 
         Try
-            objTestArray = _objApp.Tests
+            ' A copy: the placeholder must not enter the shared list of tests.
+            objTestArray = New ArrayList(_objApp.Tests)
 
             ' A placeholder with TestID "0" is put at index 0. The handlers act only when
             ' SelectedIndex > 0, so it is never edited or saved.

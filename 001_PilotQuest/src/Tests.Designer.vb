@@ -126,6 +126,7 @@ Partial Class Tests
         'ToolBar1
         '
         Me.ToolBar1.Buttons.Add(Me.ToolBarBtnHelp)
+        Me.ToolBar1.Dock = System.Windows.Forms.DockStyle.Bottom
         '
         'ImageList1
         '

@@ -210,6 +210,8 @@ Public Class Tests
                     .DataSource = objSTestList
                     .DisplayMember = "Description"
                     .ValueMember = "TestID"
+                    ' Setting the members after DataSource can leave the list without a selection.
+                    .SelectedIndex = 0
                 End With
             End If
         Catch ex As Exception
@@ -232,6 +234,8 @@ Public Class Tests
                     .DataSource = objCTestList
                     .DisplayMember = "Description"
                     .ValueMember = "TestID"
+                    ' Setting the members after DataSource can leave the list without a selection.
+                    .SelectedIndex = 0
                 End With
             End If
         Catch ex As Exception
