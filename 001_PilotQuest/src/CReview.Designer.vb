@@ -34,6 +34,7 @@ Partial Public Class CReview
         '
         'CReview
         '
+        Me.tbarTestScore.Visible = False
         Me.Controls.Add(Me.tbarTestScore)
         Me.Text = "PQ 1.0"
 

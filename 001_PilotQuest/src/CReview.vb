@@ -193,7 +193,7 @@ Partial Public Class CReview
                 Dim objTmpCatIndexList As New ArrayList
                 For Each objCatItem As Category In objCategoryList
                     Dim objReviewItem As ObjReview
-                    Dim selectedCatPerc As Integer
+                    Dim selectedCatPerc As Integer = -1
                     For Each objReviewItem In objReviewsArray
                         If objReviewItem.CatID = objCatItem.CatID Then
                             selectedCatPerc = objReviewItem.Percentage

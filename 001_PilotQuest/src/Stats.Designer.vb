@@ -33,11 +33,13 @@ Partial Class Stats
         '
         'usersSCbox
         '
+        Me.usersSCbox.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
         Me.usersSCbox.Location = New System.Drawing.Point(56, 48)
         Me.usersSCbox.Size = New System.Drawing.Size(128, 22)
         '
         'testsSCBox
         '
+        Me.testsSCBox.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
         Me.testsSCBox.Location = New System.Drawing.Point(16, 96)
         Me.testsSCBox.Size = New System.Drawing.Size(208, 22)
         '
@@ -49,6 +51,7 @@ Partial Class Stats
         '
         'dateSCbox
         '
+        Me.dateSCbox.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
         Me.dateSCbox.Location = New System.Drawing.Point(16, 200)
         Me.dateSCbox.Size = New System.Drawing.Size(208, 22)
         '

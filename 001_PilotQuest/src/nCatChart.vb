@@ -44,6 +44,7 @@ Public Class nCatChart
 
     Private objTestsArray As ArrayList
     Private objCatSum As ArrayList
+    Private objCatCount As ArrayList
     Private objCategoryList As ArrayList
     Private FullSet As ArrayList
     Private ColorsArray As ArrayList
@@ -60,6 +61,7 @@ Public Class nCatChart
         objHistoryRecord = New ObjHistory
         objReviewsArray = New ArrayList
         objCatSum = New ArrayList
+        objCatCount = New ArrayList
         Dim dtrReader As SqlCeDataReader = IDAL.GetCategories(objDAL.GetBaseTest(TestID))
         If IsNothing(dtrReader) = False Then
             objCategoryList = New ArrayList
@@ -67,6 +69,7 @@ Public Class nCatChart
                 objCategoryList.Add(New Category(CInt(dtrReader.Item("CatID")), CStr(dtrReader.Item("Description"))))
                 ' One zero total per category, kept in the same order as objCategoryList.
                 objCatSum.Add(0)
+                objCatCount.Add(0)
             End While
             If dtrReader.IsClosed = False Then
                 dtrReader.Close()
@@ -85,10 +88,11 @@ Public Class nCatChart
             Dim i As Integer = 0
             objReview = New ObjReview
             For Each objReview In objReviewsArray
-                ' A negative percentage is left out of the sum, but the average below still
-                ' divides by every test.
+                ' A negative percentage (category not in that test) is left out of the sum and
+                ' of the count the average below divides by.
                 If objReview.Percentage > -1 Then
                     objCatSum(i) += objReview.Percentage
+                    objCatCount(i) += 1
                 End If
                 ' The index advances even for a skipped review, so later reviews still land in
                 ' their own category slot.
@@ -104,8 +108,9 @@ Public Class nCatChart
         Dim CatAverage As New ArrayList
         For Each Avg In objCatSum
             ' The division gives a fraction that CInt rounds to the nearest whole number, e.g. 250
-            ' over 3 tests gives 83.
-            CatAverage.Add(CInt(Avg / objTestsArray.Count))
+            ' over 3 tests gives 83. A category no test had averages to 0.
+            CatAverage.Add(CInt(Avg / Math.Max(CInt(objCatCount(ncount)), 1)))
+            ncount += 1
         Next
 
         ColorsArray = New ArrayList

@@ -11,6 +11,7 @@ Partial Class nTestChart
     'Do not modify it using the code editor.
     <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
         'nTestChart
+        Me.ClientSize = New System.Drawing.Size(240, 294)
         Me.Text = "nTestChart"
 
     End Sub
