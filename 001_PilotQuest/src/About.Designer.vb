@@ -30,6 +30,7 @@ Partial Public Class About
         'About
         '
         Me.ControlBox = False
+        Me.ToolBar1.Visible = False
         Me.Controls.Add(Me.ToolBar1)
         Me.Menu = Me.MainMenu1
         Me.Text = "PQ 1.0"

@@ -145,7 +145,7 @@ Public Class About
             .Location = New Point(objViewProperty.TCurrentControlLocation.X + 34, objViewProperty.TCurrentControlLocation.Y)
             ' When the link fits on one line, its width shrinks to the measured text width plus 3,
             ' so the control is no wider than the text.
-            .Size = objViewProperty.ComputeControlSize(.CText.Length, "CLink")
+            .CSize = objViewProperty.ComputeControlSize(.CText.Length, "CLink")
             .Refresh()
         End With
         RemoveHandler objLabelCopyright3.Click, AddressOf objLabelCopyright3_Clicked

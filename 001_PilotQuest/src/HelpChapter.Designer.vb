@@ -13,6 +13,7 @@ Partial Class HelpChapter
         Me.MenuItem1 = New System.Windows.Forms.MenuItem
         Me.MainMenu1.MenuItems.Add(Me.MenuItem1)
         Me.MenuItem1.Text = "Help Index"
+        Me.ToolBar1.Visible = False
         Me.Controls.Add(Me.ToolBar1)
         Me.Menu = Me.MainMenu1
         Me.Text = "PQ 1.0"

@@ -253,7 +253,7 @@ Public Class HelpChapter
                     .CForeColor = Color.Blue
                     ' The web link is shifted 34 px to the right of the current layout position.
                     .Location = New Point(processor.TCurrentControlLocation.X + 34, processor.TCurrentControlLocation.Y)
-                    .Size = processor.ComputeControlSize(.CText.Length, "CLink")
+                    .CSize = processor.ComputeControlSize(.CText.Length, "CLink")
                     .Refresh()
                 End With
                 RemoveHandler LabelChapter4.Click, AddressOf objLabelCopyright3_Clicked

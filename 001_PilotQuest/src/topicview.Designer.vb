@@ -27,6 +27,7 @@ Partial Public Class TopicView
         '
         Me.TBHelp.Buttons.Add(Me.TBHPreviousTopic)
         Me.TBHelp.Buttons.Add(Me.TBHNextTopic)
+        Me.TBHelp.Dock = System.Windows.Forms.DockStyle.Bottom
         '
         'imlToolBarViewTopic
         '

@@ -37,7 +37,9 @@ Public Class TopicView
                 End If
                 itmImage = New Bitmap(IO.Path.GetFullPath(strFileName))
                 Try
-                    Me.imlToolBarViewTopic.Images.Add(itmImage)
+                    ' A copy: the list may keep the image it is given, and the next pass disposes
+                    ' itmImage.
+                    Me.imlToolBarViewTopic.Images.Add(New Bitmap(itmImage))
                 Catch
                 End Try
             End If
