@@ -82,7 +82,7 @@ Public Class TestView
                 End If
                 TmpImg = New Bitmap(IO.Path.GetFullPath(PathToImg))
                 Try
-                    imlToolBarViewTest.Images.Add(TmpImg)
+                    imlToolBarViewTest.Images.Add(New Bitmap(TmpImg))
                 Catch
                 End Try 'Cannot load images
             End If

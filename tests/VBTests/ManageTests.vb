@@ -98,6 +98,10 @@ Public Class ManageTests
         Dim asked = PilotQuest.Common.objTest.QuestStatusList.Cast(Of QStatus)()
         Assert.Equal({2, 2}, asked.Select(Function(q) q.CatId))
         options.Close()
+        Dim view As New TestView(False)
+        view.Show()
+        Assert.Equal("Meteorology", TestDevice.FieldOf(Of Panel)(view, "objPanel").Controls.OfType(Of CustomBox).First().Text)
+        view.Close()
     End Sub
 
     <Fact>
