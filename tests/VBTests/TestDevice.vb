@@ -63,7 +63,8 @@ Module TestDevice
 
     ''' <summary>
     ''' Runs action on a thread of its own, as the program's one UI thread: a path that ends in
-    ''' Application.Exit stops that thread's message loops for good.
+    ''' Application.Exit stops that thread's message loops for good. The quit it posts here too is
+    ''' taken by DoEvents, or the next dialog on this thread would close at once.
     ''' </summary>
     Public Sub OnOwnThread(ByVal action As Action)
         Dim failure As Exception = Nothing
@@ -76,6 +77,7 @@ Module TestDevice
                                        End Sub)
         ui.Start()
         ui.Join()
+        Application.DoEvents()
         If failure IsNot Nothing Then Throw New Exception(failure.Message, failure)
     End Sub
 
