@@ -68,7 +68,7 @@ Partial Public Class Registration
     '@ btnRegister
     Me.btnRegister.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular)
     Me.btnRegister.Location = New System.Drawing.Point(144, 184)
-    Me.btnRegister.Size = New System.Drawing.Size(82, 19)
+    Me.btnRegister.Size = New System.Drawing.Size(82, 22)
     Me.btnRegister.Text = "Register"
     '@ Panel1
     Me.Panel1.Controls.Add(Me.btnCancel)
@@ -83,7 +83,7 @@ Partial Public Class Registration
     '@ btnCancel
     Me.btnCancel.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular)
     Me.btnCancel.Location = New System.Drawing.Point(88, 184)
-    Me.btnCancel.Size = New System.Drawing.Size(48, 19)
+    Me.btnCancel.Size = New System.Drawing.Size(48, 22)
     Me.btnCancel.Text = "Cancel"
     '@ PictureBox1
     Me.PictureBox1.Size = New System.Drawing.Size(240, 320)

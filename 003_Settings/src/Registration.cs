@@ -77,7 +77,7 @@ namespace Settings
 			this.p4box.TextChanged += new System.EventHandler(this.p4box_TextChanged);
 			this.btnRegister.Font = new System.Drawing.Font("Tahoma", 8.25F, System.Drawing.FontStyle.Regular);
 			this.btnRegister.Location = new System.Drawing.Point(160, 208);
-			this.btnRegister.Size = new System.Drawing.Size(64, 19);
+			this.btnRegister.Size = new System.Drawing.Size(64, 22);
 			this.btnRegister.Text = "Register";
 			this.btnRegister.Click += new System.EventHandler(this.btnRegister_Click);
 			this.p3box.BackColor = System.Drawing.Color.AliceBlue;
@@ -108,7 +108,7 @@ namespace Settings
 			this.PictureBox1.Size = new System.Drawing.Size(240, 328);
 			this.btnCancel.Font = new System.Drawing.Font("Tahoma", 8.25F, System.Drawing.FontStyle.Regular);
 			this.btnCancel.Location = new System.Drawing.Point(88, 208);
-			this.btnCancel.Size = new System.Drawing.Size(64, 19);
+			this.btnCancel.Size = new System.Drawing.Size(64, 22);
 			this.btnCancel.Text = "Cancel";
 			this.btnCancel.Click += new System.EventHandler(this.btnCancel_Click);
 			this.ClientSize = new System.Drawing.Size(250, 303);
