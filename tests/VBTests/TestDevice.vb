@@ -39,25 +39,30 @@ Module TestDevice
         Return dir
     End Function
 
-    ''' <summary>Runs action, answering each message box with answer; returns their texts.</summary>
-    Public Function Answering(ByVal answer As DialogResult, ByVal action As Action) As List(Of String)
-        Dim texts As New List(Of String)
-        Dim answered As New HashSet(Of Form)
+    ''' <summary>Runs action while tick runs every 50 ms in its message loops, a dialog's too.</summary>
+    Public Sub Watching(ByVal action As Action, ByVal tick As Action)
         Dim timer As New Timer With {.Interval = 50}
-        AddHandler timer.Tick, Sub()
-                                   For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
-                                       Dim text As FieldInfo = f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
-                                       If text Is Nothing OrElse Not answered.Add(f) Then Continue For
-                                       texts.Add(CStr(text.GetValue(f)))
-                                       f.DialogResult = answer
-                                   Next
-                               End Sub
+        AddHandler timer.Tick, Sub() tick()
         timer.Start()
         Try
             action()
         Finally
             timer.Dispose()
         End Try
+    End Sub
+
+    ''' <summary>Runs action, answering each message box with answer; returns their texts.</summary>
+    Public Function Answering(ByVal answer As DialogResult, ByVal action As Action) As List(Of String)
+        Dim texts As New List(Of String)
+        Dim answered As New HashSet(Of Form)
+        Watching(action, Sub()
+                             For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
+                                 Dim text As FieldInfo = f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
+                                 If text Is Nothing OrElse Not answered.Add(f) Then Continue For
+                                 texts.Add(CStr(text.GetValue(f)))
+                                 f.DialogResult = answer
+                             Next
+                         End Sub)
         Return texts
     End Function
 

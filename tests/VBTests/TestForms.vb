@@ -6,19 +6,12 @@ Module TestForms
     ''' <summary>Runs action and closes each form of type T it opens; returns the last one.</summary>
     Public Function Opened(Of T As Form)(ByVal action As Action) As T
         Dim found As T = Nothing
-        Dim timer As New Timer With {.Interval = 50}
-        AddHandler timer.Tick, Sub()
-                                   For Each f As T In Application.OpenForms.OfType(Of T).ToList()
-                                       found = f
-                                       f.Close()
-                                   Next
-                               End Sub
-        timer.Start()
-        Try
-            action()
-        Finally
-            timer.Dispose()
-        End Try
+        TestDevice.Watching(action, Sub()
+                                        For Each f As T In Application.OpenForms.OfType(Of T).ToList()
+                                            found = f
+                                            f.Close()
+                                        Next
+                                    End Sub)
         Return found
     End Function
 
