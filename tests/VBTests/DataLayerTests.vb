@@ -7,9 +7,7 @@ Public Class DataLayerTests
     Private ReadOnly dal As AppObjDAL
 
     Public Sub New()
-        TestDevice.UseFreshData()
-        PilotQuest.Common._objApp = New ObjApp
-        dal = PilotQuest.Common.objDAL
+        dal = TestDevice.UseFreshApp()
     End Sub
 
     <Fact>

@@ -8,8 +8,7 @@ Public Class HelpAboutTests
 
     Public Sub New()
         TestDevice.ClearRegistry()
-        TestDevice.UseFreshData()
-        PilotQuest.Common._objApp = New ObjApp
+        TestDevice.UseFreshApp()
     End Sub
 
     Private Shared Function Links(ByVal form As Form) As String()

@@ -1,20 +1,8 @@
--- A test package for the package tests and a run by hand (not shipped): Updates\PQ_Nav.sdf, laid
--- out like Data\PQ_Trial.sql with its MasterTests row first; its picture is Updates\TImg\nav1.jpg.
-CREATE TABLE MasterTests(ID INTEGER NOT NULL PRIMARY KEY, TestID TEXT NOT NULL COLLATE NOCASE,
-  Description TEXT NOT NULL COLLATE NOCASE, Version TEXT NOT NULL COLLATE NOCASE,
-  Base TEXT NOT NULL COLLATE NOCASE, DisplayIm TEXT NOT NULL COLLATE NOCASE,
-  PercentageToPass INTEGER NOT NULL, Timer TEXT NOT NULL COLLATE NOCASE);
-CREATE TABLE Categories(ID INTEGER NOT NULL PRIMARY KEY, CatID INTEGER NOT NULL,
-  TestID TEXT NOT NULL COLLATE NOCASE, Description TEXT NOT NULL COLLATE NOCASE);
-CREATE TABLE Questions(QuestID INTEGER NOT NULL PRIMARY KEY, TestID TEXT NOT NULL COLLATE NOCASE,
-  CatID INTEGER NOT NULL, Overview TEXT NOT NULL COLLATE NOCASE, Img TEXT NOT NULL COLLATE NOCASE,
-  mImg TEXT NOT NULL COLLATE NOCASE, Ord INTEGER NOT NULL, SMKCode TEXT NOT NULL COLLATE NOCASE);
-CREATE TABLE Answers(AnsID INTEGER NOT NULL PRIMARY KEY, QuestID INTEGER NOT NULL,
-  AText TEXT NOT NULL COLLATE NOCASE, Valid BIT NOT NULL, Img TEXT NOT NULL COLLATE NOCASE,
-  mImg TEXT NOT NULL COLLATE NOCASE, Ord INTEGER NOT NULL);
-CREATE TABLE SMKCodes(SMKCode TEXT NOT NULL COLLATE NOCASE, Description TEXT NOT NULL COLLATE NOCASE,
-  CFRCode TEXT NOT NULL COLLATE NOCASE);
-CREATE TABLE CFRCodes(CFRCode TEXT NOT NULL COLLATE NOCASE, Description TEXT NOT NULL COLLATE NOCASE);
+-- A test package for the package tests and a run by hand (not shipped): Updates\PQ_Nav.sdf, built
+-- on the tables of Data\PQ_Trial.sql (read first) with its own rows, MasterTests first; its
+-- picture is Updates\TImg\nav1.jpg.
+DELETE FROM MasterTests; DELETE FROM Categories; DELETE FROM Questions; DELETE FROM Answers;
+DELETE FROM SMKCodes; DELETE FROM CFRCodes;
 
 INSERT INTO MasterTests VALUES(1, 'PQ_Nav', 'Navigation', '1.0', '', 'True', 70, '00:10:00');
 INSERT INTO Categories VALUES(1, 1, 'PQ_Nav', 'Navigation');

@@ -53,7 +53,7 @@ Public Class PackageTests
         Dim pkg As String = "/tmp/pqpkg-" & Guid.NewGuid().ToString("N")
         Directory.CreateDirectory(pkg & "/Updates/TImg")
         File.WriteAllText(pkg & "/Updates/TImg/nav1.jpg", "")
-        Process.Start("sqlite3", String.Format("-bail ""{0}/Updates/PQ_Nav.sdf"" "".read '{1}'""", pkg, Path.Combine(Path.GetDirectoryName(source), "PQ_Nav.sql"))).WaitForExit()
+        Process.Start("sqlite3", String.Format("-bail ""{0}/Updates/PQ_Nav.sdf"" "".read '{1}'"" "".read '{2}'""", pkg, Path.Combine(Path.GetDirectoryName(source), "../../001_PilotQuest/src/Data/PQ_Trial.sql"), Path.Combine(Path.GetDirectoryName(source), "PQ_Nav.sql"))).WaitForExit()
         For Each entry As String() In {({"ZALRARO CORP PilotQuest", dir}), ({"ZALRARO CORP PilotQuest Test", pkg})}
             Dim key As RegistryKey = Registry.LocalMachine.CreateSubKey("SOFTWARE\Apps\" & entry(0))
             key.SetValue("Instl", 1)

@@ -8,9 +8,7 @@ Public Class ReviewTests
     Private ReadOnly dal As AppObjDAL
 
     Public Sub New()
-        TestDevice.UseFreshData()
-        PilotQuest.Common._objApp = New ObjApp
-        dal = PilotQuest.Common.objDAL
+        dal = TestDevice.UseFreshApp()
     End Sub
 
     ''' <summary>A result of user 1 for PQ_Trial on the given day, with one review per (CatID, Percentage) pair.</summary>

@@ -39,6 +39,13 @@ Module TestDevice
         Return dir
     End Function
 
+    ''' <summary>UseFreshData, then the application object the menu makes; returns its data layer.</summary>
+    Public Function UseFreshApp() As AppObjDAL
+        UseFreshData()
+        PilotQuest.Common._objApp = New ObjApp
+        Return PilotQuest.Common.objDAL
+    End Function
+
     ''' <summary>Runs action while tick runs every 50 ms in its message loops, a dialog's too.</summary>
     Public Sub Watching(ByVal action As Action, ByVal tick As Action)
         Dim timer As New Timer With {.Interval = 50}

@@ -6,8 +6,7 @@
 Public Class TestTakingTests
 
     Public Sub New()
-        TestDevice.UseFreshData()
-        PilotQuest.Common._objApp = New ObjApp
+        TestDevice.UseFreshApp()
     End Sub
 
     ' The Test that TestOptions builds for the trial: the user, random order, number of questions.
