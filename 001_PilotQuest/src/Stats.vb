@@ -95,31 +95,33 @@ Public Class Stats
                         .DataSource = objUniqueTests
                     End With
                 Else 'no tests found
-                    ' A pilot without tests leaves both lists empty, but the check boxes stay as
-                    ' they were.
-                    testsSCBox.DataSource = Nothing
-                    dateSCbox.DataSource = Nothing
+                    ' A pilot without tests leaves nothing to display, as the placeholder does.
+                    ResetSelection()
                 End If
 
             Else 'A specific user not selected
-                ' Choosing the placeholder resets the whole dialog to its initial disabled state.
-                objTestsArray = Nothing
-                objUniqueTests = Nothing
-                testsSCBox.DataSource = Nothing
-                testsSCBox.Enabled = False
-                dateSCbox.DataSource = Nothing
-                OverallCheckBox.CheckState = CheckState.Unchecked
-                CatCheckBox.CheckState = CheckState.Unchecked
-                OverallCheckBox.Enabled = False
-                CatCheckBox.Enabled = False
-                dateSCbox.Enabled = False
-                btnDisplayGraph.Enabled = False
+                ResetSelection()
             End If
 
         Catch ex As Exception
             MessageBox.Show(ex.Message, Common.AppHeaderName)
         Finally
         End Try
+    End Sub
+
+    ' Resets the whole dialog to its initial disabled state.
+    Private Sub ResetSelection()
+        objTestsArray = Nothing
+        objUniqueTests = Nothing
+        testsSCBox.DataSource = Nothing
+        testsSCBox.Enabled = False
+        dateSCbox.DataSource = Nothing
+        OverallCheckBox.CheckState = CheckState.Unchecked
+        CatCheckBox.CheckState = CheckState.Unchecked
+        OverallCheckBox.Enabled = False
+        CatCheckBox.Enabled = False
+        dateSCbox.Enabled = False
+        btnDisplayGraph.Enabled = False
     End Sub
 
     Private Sub btnDisplayGraph_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnDisplayGraph.Click

@@ -46,6 +46,7 @@ Partial Class TestOptions
         '
         'cmbTests
         '
+        Me.cmbTests.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
         Me.cmbTests.Location = New System.Drawing.Point(56, 40)
         Me.cmbTests.Size = New System.Drawing.Size(168, 22)
         '
@@ -69,6 +70,7 @@ Partial Class TestOptions
         '
         'cmbNumberOfQs
         '
+        Me.cmbNumberOfQs.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
         Me.cmbNumberOfQs.Items.Add("30")
         Me.cmbNumberOfQs.Items.Add("60")
         Me.cmbNumberOfQs.Items.Add("100")
@@ -104,6 +106,7 @@ Partial Class TestOptions
         '
         'cmbMode
         '
+        Me.cmbMode.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
         Me.cmbMode.Items.Add("Learning")
         Me.cmbMode.Items.Add("Pre-Test")
         Me.cmbMode.Items.Add("Test")

@@ -875,11 +875,6 @@ Public Class TestView
                     'Mark
                     If Not Qstatus.Marked Then
                         Qstatus.Marked = True
-                        ' Marking an already answered question also adds to advCounter. Unmarking
-                        ' leaves advCounter unchanged.
-                        If Qstatus.Answered Then
-                            objTest.advCounter = objTest.advCounter + 1
-                        End If
                     Else
                         Qstatus.Marked = False
                     End If

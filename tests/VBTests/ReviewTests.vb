@@ -28,6 +28,8 @@ Public Class ReviewTests
     <Fact>
     Public Sub Reviews_UserTestAndDateOpenTheResultLaidOutLikeTheScore()
         AddResult(1, 60, 1, 50, 3, 80)
+        Assert.True(dal.AddUser("Second", "P2"))
+        PilotQuest.Common._objApp.Users = Nothing
         Dim stats As New Stats
         stats.Show()
         stats.usersSCbox.SelectedIndex = 1
@@ -44,6 +46,14 @@ Public Class ReviewTests
         ' Meteorology has no review row in this result: it gets no bar.
         Assert.Equal({"1. ", "50%", "2. ", "80%", "1. Air Law", "2. Navigation"}, shown.Skip(6))
         review.Close()
+
+        ' A pilot without results leaves nothing to display, whatever was ticked before.
+        stats.CatCheckBox.Checked = True
+        stats.usersSCbox.SelectedIndex = 2
+        Assert.False(stats.btnDisplayGraph.Enabled Or stats.testsSCBox.Enabled Or stats.CatCheckBox.Enabled)
+        stats.usersSCbox.SelectedIndex = 1
+        stats.testsSCBox.SelectedIndex = 1
+        Assert.True(stats.btnDisplayGraph.Enabled And stats.CatCheckBox.Enabled)
         stats.Close()
     End Sub
 

@@ -50,6 +50,23 @@ Public Class TestTakingTests
     End Sub
 
     <Fact>
+    Public Sub Progress_CountsAnsweredQuestionsAndNotMarks()
+        Dim test As Test = StartTrial(False, "All")
+        objViewOption = New ViewOption(False, True, False, False)
+        Dim view As New TestView(False)
+        view.Show()
+        Dim press = Sub(button As ToolBarButton) TestDevice.CallPrivate(view, "ToolBar1_ButtonClick", view.TBView, New ToolBarButtonClickEventArgs(button))
+        test.QuestStatusList(0).SelectedAnswerIDsList.Add(1, 1)
+        press(view.ToolBarBtnAnswer)
+        press(view.ToolBarBtnPrevious)
+        For Each button In {view.ToolBarBtnMark, view.ToolBarBtnMark, view.ToolBarBtnMark, view.ToolBarBtnAnswer}
+            press(button)
+        Next
+        Assert.Equal(12, test.PercentageComplete)
+        view.Close()
+    End Sub
+
+    <Fact>
     Public Sub Answer_IsRightOnlyWithExactlyTheCorrectPicks()
         Dim test As Test = StartTrial(False, "All")
         test.Counter = 1
