@@ -398,9 +398,6 @@ namespace aviaE6B
 			double RWYrumb;
 			double ALPHA;
 			double yg;
-			double BETA;
-			double xgg;
-			double ygg;
 			double VSVYET;
 			if (WSPD<0)
 				return -501;
@@ -417,13 +414,10 @@ namespace aviaE6B
 			RWYrumb=WDIR*Math.PI/180;
 			ALPHA=RCRS*Math.PI/180;
 			yg=ALPHA-RWYrumb-Math.PI;
-			// The divisor WSPD*sin(yg) is zero with no wind or with wind parallel to the course,
-			// and then the steps below do not give a finite TAS. WSPD1 is the ground speed from
-			// field 3, limited to 10..600 (codes -801, -802).
-			BETA=(WSPD1-WSPD*Math.Cos(yg))/(WSPD*Math.Sin(yg));
-			xgg=1/BETA;
-			ygg=Math.Atan(xgg);
-			VSVYET=WSPD*Math.Sin(yg)/Math.Sin(ygg);
+			// The TAS vector is the ground vector less the wind vector, so calm wind and wind along
+			// the course give a TAS too. WSPD1 is the ground speed from field 3, limited to 10..600
+			// (codes -801, -802).
+			VSVYET=Math.Sqrt(WSPD1*WSPD1+WSPD*WSPD-2*WSPD1*WSPD*Math.Cos(yg));
 			if(VSVYET<=WSPD)
 				MessageBox.Show("TAS should be bigger than WSPD!");
 			return VSVYET;

@@ -76,6 +76,8 @@ namespace aviaE6B
 			this.MouseDown+=new MouseEventHandler(CustomButton_MouseDown);
 			this.MouseUp+=new MouseEventHandler(CustomButton_MouseUp);
 			this.EnabledChanged+=new EventHandler(CustomButton_EnabledChanged);
+			// As on the device, a tap takes no focus, so a key does not validate the selected field.
+			SetStyle(ControlStyles.Selectable, false);
 
 
 			if( bkActiveButton == null )
@@ -128,6 +130,8 @@ namespace aviaE6B
 			this.MouseDown+=new MouseEventHandler(CustomButton_MouseDown);
 			this.MouseUp+=new MouseEventHandler(CustomButton_MouseUp);
 			this.EnabledChanged+=new EventHandler(CustomButton_EnabledChanged);
+			// As on the device, a tap takes no focus, so a key does not validate the selected field.
+			SetStyle(ControlStyles.Selectable, false);
 
 			ImageBack = bg.Active_G;
 			bkActiveButton = bg.Active_G;

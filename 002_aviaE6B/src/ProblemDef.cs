@@ -157,9 +157,9 @@ namespace aviaE6B
 										case -802: Fields[i].bValue = false; throw new ApplicationException("GS too big! (GS < 600)"); 
 								}
 								Fields[i].Calculated = true;
-								// Keeps the field's own Unit object, not a copy, and skips the
-								// clearing done by the LastComputed setter.
-								lastComputed = Fields[i].Unit;
+								// Keeps a copy, which a later failed formula cannot overwrite, and
+								// skips the clearing done by the LastComputed setter.
+								lastComputed = Fields[i].Unit.Clone();
 								break;
 							}
 						}

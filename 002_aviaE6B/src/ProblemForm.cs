@@ -681,9 +681,9 @@ namespace aviaE6B
 				if (i != idx) //if the user does not type in this box, grey or black
 				{				
 					if (problem.Fields[i].Calculated)
-						textBox.ForeColor = Color.Green;
+						textBox.setColors(Color.Green);
 					else
-						textBox.ForeColor = Color.Black;
+						textBox.setColors(Color.Black);
 					CustomButton mesure = (CustomButton)problemMeasures[i];
 					mesure.SetText ( problem.Fields[i].UnitName);
 				}

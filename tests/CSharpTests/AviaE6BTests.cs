@@ -51,6 +51,26 @@ namespace CSharpTests
 			return p;
 		}
 
+		// A tap as the window system hands it to the control: its own mouse handling, focus included.
+		static void Tap(Control c)
+		{
+			var wndProc = typeof(Control).GetMethod("WndProc", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance);
+			foreach (int msg in new[] { 0x201, 0x202 })
+				wndProc.Invoke(c, new object[] { Message.Create(c.Handle, msg, IntPtr.Zero, IntPtr.Zero) });
+		}
+
+		// The colours of the box's text as it is drawn.
+		static bool Draws(Control box, System.Drawing.Color color)
+		{
+			var bmp = new System.Drawing.Bitmap(box.Width, box.Height);
+			box.DrawToBitmap(bmp, new System.Drawing.Rectangle(0, 0, box.Width, box.Height));
+			for (int x = 0; x < bmp.Width; x++)
+				for (int y = 0; y < bmp.Height; y++)
+					if (bmp.GetPixel(x, y).ToArgb() == color.ToArgb())
+						return true;
+			return false;
+		}
+
 		[Fact]
 		public void DistanceFlown_IsComputedFromKeypadEntries()
 		{
@@ -61,6 +81,34 @@ namespace CSharpTests
 			Enter(form, 1, "01:30:00");
 			TestDevice.Call(form, "calcClick", null, EventArgs.Empty);
 			Assert.Equal("180", Box(form, 2).Text);
+			Assert.True(Draws(Box(form, 2), System.Drawing.Color.Green));
+			Assert.False(Draws(Box(form, 0), System.Drawing.Color.Green));
+		}
+
+		[Fact]
+		public void Keypad_RetypesAFieldAfterItsError()
+		{
+			var av = new AVCalculator("", "", "", 0);
+			ProblemForm form = Open(av, "ENDUR");
+			form.Show();
+			Action<int, string> type = (row, keys) =>
+			{
+				Tap(Box(form, row));
+				foreach (char c in keys)
+					Tap(TestDevice.Field<CustomButton>(form, c == ':' ? "btn2points" : c == 'C' ? "buttonClear" : "button" + c));
+			};
+			CustomButton compute = TestDevice.Field<CustomButton>(form, "btnCompute");
+			var shown = TestDevice.Answering(DialogResult.OK, () =>
+			{
+				type(0, "50");
+				type(2, "2:30");
+				Tap(compute);
+				type(2, "C02:30:00");
+				Tap(compute);
+			});
+			Assert.Equal(new[] { "Invalid format.Format required for HMS: HH:MM:SS" }, shown);
+			Assert.Equal("20", Box(form, 1).Text);
+			form.Hide();
 		}
 
 		[Fact]
@@ -75,6 +123,11 @@ namespace CSharpTests
 			Assert.Equal(new[] { "5466.8", "7828.7" }, new[] { p.Fields[3].GetDisplayValue(), p.Fields[4].GetDisplayValue() });
 			p = Solve(av, "REQ TAS", "270", "20", "5", "100");
 			Assert.Equal("353.5", p.Fields[5].GetDisplayValue());
+			// Calm wind, and wind straight behind.
+			p = Solve(av, "REQ TAS", "0", "0", "90", "120");
+			Assert.Equal(new[] { "120", "90" }, new[] { p.Fields[4].GetDisplayValue(), p.Fields[5].GetDisplayValue() });
+			p = Solve(av, "REQ TAS", "0", "20", "180", "120");
+			Assert.Equal(new[] { "100", "180" }, new[] { p.Fields[4].GetDisplayValue(), p.Fields[5].GetDisplayValue() });
 		}
 
 		[Fact]
@@ -96,6 +149,13 @@ namespace CSharpTests
 			var error = Assert.Throws<ApplicationException>(() => Solve(av, "HDG/GS", "90", "120", "100", "360"));
 			Assert.Equal("True air speed too small! (TAS > WSPD)", error.Message);
 			Assert.False(av.problems.First(d => d.Name == "HDG/GS").Fields[5].HasValue);
+
+			// After a failed formula the next problem gets the last good result.
+			Open(av, "LEG TIME");
+			p = Solve(av, "LEG TIME", "210", "84");
+			p.Fields[1].SetDisplayVal("0");
+			Assert.Throws<ApplicationException>(() => p.UpdateFields(1));
+			Assert.Equal("02:30:00", Box(Open(av, "ENDUR"), 2).Text);
 		}
 
 		[Fact]
