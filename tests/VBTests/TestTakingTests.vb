@@ -52,7 +52,7 @@ Public Class TestTakingTests
     <Fact>
     Public Sub Progress_CountsAnsweredQuestionsAndNotMarks()
         Dim test As Test = StartTrial(False, "All")
-        objViewOption = New ViewOption(False, True, False, False)
+        objViewOption = New ViewOption(False, False, False, False)
         Dim view As New TestView(False)
         view.Show()
         Dim press = Sub(button As ToolBarButton) TestDevice.CallPrivate(view, "ToolBar1_ButtonClick", view.TBView, New ToolBarButtonClickEventArgs(button))
