@@ -32,7 +32,13 @@ namespace CSharpTests
 		{
 			TestDevice.Call(form, "textBox_Click", Box(form, row), EventArgs.Empty);
 			foreach (char c in keys)
-				Press(form, c == ':' ? "btn2points" : c == '.' ? "buttonDot" : "button" + c);
+				Press(form, Key(c));
+		}
+
+		// The keypad key that types c; C clears the entry.
+		static string Key(char c)
+		{
+			return c == ':' ? "btn2points" : c == '.' ? "buttonDot" : c == 'C' ? "buttonClear" : "button" + c;
 		}
 
 		static void Press(object form, string button)
@@ -59,7 +65,7 @@ namespace CSharpTests
 				wndProc.Invoke(c, new object[] { Message.Create(c.Handle, msg, IntPtr.Zero, IntPtr.Zero) });
 		}
 
-		// The colours of the box's text as it is drawn.
+		// True when the box, drawn as on screen, has a pixel of the given colour (its text's).
 		static bool Draws(Control box, System.Drawing.Color color)
 		{
 			var bmp = new System.Drawing.Bitmap(box.Width, box.Height);
@@ -95,7 +101,7 @@ namespace CSharpTests
 			{
 				Tap(Box(form, row));
 				foreach (char c in keys)
-					Tap(TestDevice.Field<CustomButton>(form, c == ':' ? "btn2points" : c == 'C' ? "buttonClear" : "button" + c));
+					Tap(TestDevice.Field<CustomButton>(form, Key(c)));
 			};
 			CustomButton compute = TestDevice.Field<CustomButton>(form, "btnCompute");
 			var shown = TestDevice.Answering(DialogResult.OK, () =>
