@@ -6,8 +6,9 @@ Partial Public Class AppObjDAL
 #Region "Test Settings"
     ''' <summary>
     ''' The same UPDATE runs on the main database and on the connection returned by Me(TestID), so
-    ''' both copies of the test's MasterTests row agree. The main database is updated first. If the
-    ''' second update fails, it returns False with the main copy already changed.
+    ''' both copies of the test's MasterTests row agree; a custom test has no database of its own,
+    ''' so only its main row changes. The main database is updated first. If the second update
+    ''' fails, it returns False with the main copy already changed.
     ''' </summary>
     Public Function UpdateTestSettings(ByVal TestID As String, ByVal DisplayImgs As Boolean, ByVal PercentageToPass As Integer, ByVal ElapseTime As String) As Boolean
         Dim strSql As String
@@ -32,12 +33,13 @@ Partial Public Class AppObjDAL
         AddTextParameter(cmd1, "@TestID", TestID)
         Try
             cmd.ExecuteNonQuery()
-            cmd1.ExecuteNonQuery()
+            If Not Me(TestID) Is Nothing Then cmd1.ExecuteNonQuery()
             Return True
         Catch ex As Exception
             Return False
         Finally
             cmd.Dispose()
+            cmd1.Dispose()
         End Try
     End Function
 #End Region

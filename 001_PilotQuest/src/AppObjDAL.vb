@@ -26,6 +26,7 @@ Partial Public Class AppObjDAL
             ' column that is never null.
             temp = CInt(dr(0)) : If temp > MaxNo Then MaxNo = temp
         End While
+        dr.Close()
         curr_num = MaxNo + 1
         Return curr_num
     End Function

@@ -62,9 +62,7 @@ Public Class AppObjUpdateDAL
                Return myD.ExecuteReader
 
            Catch eSQL As SqlCeException
-               If Not (Trim(eSQL.Message) = "") Then
-                   Throw eSQL
-               End If
+               Throw eSQL
 
            Catch eX As Exception
                Throw eX
@@ -85,9 +83,7 @@ Public Class AppObjUpdateDAL
                Return myD.ExecuteReader
 
            Catch eSQL As SqlCeException
-               If Not (Trim(eSQL.Message) = "") Then
-                   Throw eSQL
-               End If
+               Throw eSQL
 
            Catch eX As Exception
                Throw eX
@@ -109,9 +105,7 @@ Public Class AppObjUpdateDAL
            Try
                Return myD.ExecuteReader
            Catch eSQL As System.Data.SqlServerCe.SqlCeException
-               If Not (Trim(eSQL.Message) = "") Then
-                   Throw eSQL
-               End If
+               Throw eSQL
            Catch eX As Exception
                Throw eX
            Finally
@@ -142,9 +136,7 @@ Public Class AppObjUpdateDAL
            Try
                Return myD.ExecuteReader
            Catch eSQL As SqlCeException
-               If Not (Trim(eSQL.Message) = "") Then
-                   Throw eSQL
-               End If
+               Throw eSQL
            Catch eX As Exception
                Throw eX
            Finally
@@ -168,9 +160,7 @@ Public Class AppObjUpdateDAL
            Try
                Return myD.ExecuteReader
            Catch eSQL As SqlCeException
-               If Not (Trim(eSQL.Message) = "") Then
-                   Throw eSQL
-               End If
+               Throw eSQL
            Catch eX As Exception
                Throw eX
            Finally
@@ -191,9 +181,7 @@ Public Class AppObjUpdateDAL
            Try
                Return myD.ExecuteReader
            Catch eSQL As SqlCeException
-               If Not (Trim(eSQL.Message) = "") Then
-                   Throw eSQL
-               End If
+               Throw eSQL
            Catch eX As Exception
                Throw eX
            Finally

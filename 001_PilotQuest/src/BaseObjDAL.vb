@@ -140,6 +140,8 @@ Public Class BaseObjDAL
             For Each objTestCon In _TestConArray
                 If objTestCon.TestID = TestID Then Exit For
             Next
+            ' A test without its own database (a custom test) has no entry, and no connection.
+            If objTestCon.TestID <> TestID OrElse objTestCon.ConnectionT Is Nothing Then Return Nothing
 
             ' Reopening here lets CloseTestConnections run between uses.
             If objTestCon.ConnectionT.State <> ConnectionState.Open Then

@@ -55,9 +55,11 @@ Public Class IDAL
 
             Dim objSettings As New Settings.InterfaceR
             objSettings.DeleteTestReg(TestID)
+            Return True
         Catch ex As Exception
-            ' Errors are shown to the user and not rethrown, so callers never see the exception.
+            ' Errors are shown to the user and not rethrown; callers get False.
             MessageBox.Show("Error removing test!", AppHeaderName)
+            Return False
         End Try
 
     End Function

@@ -121,40 +121,39 @@ Public Class ObjApp
                 Dim b1 As Boolean
                 Dim c1 As String
 
-                ' Columns that read as Nothing become "", except DisplayIm, which defaults to
-                ' True.
-                If result("TestID") Is Nothing Then
+                ' NULL columns (DBNull) become "", except DisplayIm, which defaults to True.
+                If IsDBNull(result("TestID")) Then
                     s3 = ""
                 Else
                     s3 = result("TestID")
                 End If
-                If result("Description") Is Nothing Then
+                If IsDBNull(result("Description")) Then
                     s2 = ""
                 Else
                     s2 = CStr(result("Description"))
                 End If
 
-                If result("Version") Is Nothing Then
+                If IsDBNull(result("Version")) Then
                     s5 = ""
                 Else
                     s5 = result("Version")
                 End If
-                If result("Base") Is Nothing Then
+                If IsDBNull(result("Base")) Then
                     s1 = ""
                 Else
                     s1 = result("Base")
                 End If
-                If result("DisplayIm") Is Nothing Then
+                If IsDBNull(result("DisplayIm")) Then
                     b1 = True
                 Else
                     b1 = CBool(Trim(result("DisplayIm")))
                 End If
-                If result("PercentageToPass") Is Nothing Then
+                If IsDBNull(result("PercentageToPass")) Then
                     s4 = ""
                 Else
                     s4 = result("PercentageToPass")
                 End If
-                If result("Timer") Is Nothing Then
+                If IsDBNull(result("Timer")) Then
                     c1 = ""
                 Else
                     c1 = result("Timer")

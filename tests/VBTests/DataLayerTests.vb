@@ -81,6 +81,27 @@ Public Class DataLayerTests
     End Sub
 
     <Fact>
+    Public Sub Tests_ANullColumnReadsAsBlank()
+        ' SQL CE hands a NULL over as DBNull.
+        TestDevice.Exec(PilotQuest.Common.SQL_CE_PilotQuestDB, "CREATE TABLE m AS SELECT * FROM MasterTests; DROP TABLE MasterTests; " &
+                        "ALTER TABLE m RENAME TO MasterTests; UPDATE MasterTests SET Version = NULL, Timer = NULL")
+
+        Dim trial As Test = CType(New ObjApp().Tests(0), Test)
+
+        Assert.Equal({"PQ_Trial", "", "00:00:00"}, {trial.TestID, trial.Version, trial.ElapseTime.ToString()})
+    End Sub
+
+    <Fact>
+    Public Sub Tests_RemovingATestAgainAfterTheLastIsGone()
+        dal.RemoveTest("PQ_Trial")
+        Dim restarted As New AppObjDAL
+
+        restarted.RemoveTest("PQ_Trial")
+
+        Assert.False(restarted.GetTests().Read())
+    End Sub
+
+    <Fact>
     Public Sub Help_FormTopicsAndChapters()
         Dim topics = dal.GetHelpTopics(0, "TestView")
         Assert.Equal({"The question screen", "The question grid"}, topics.Cast(Of ObjTopic).Select(Function(t) t.Topic))

@@ -93,6 +93,14 @@ Module TestDevice
         If failure IsNot Nothing Then Throw New Exception(failure.Message, failure)
     End Sub
 
+    ''' <summary>Runs sql on the database file at path, as an edit of the data by hand.</summary>
+    Public Sub Exec(ByVal path As String, ByVal sql As String)
+        Using cn As New System.Data.SqlServerCe.SqlCeConnection("DataSource=" & path & ";")
+            cn.Open()
+            Call New System.Data.SqlServerCe.SqlCeCommand(sql, cn).ExecuteNonQuery()
+        End Using
+    End Sub
+
     Public Function CallPrivate(ByVal target As Object, ByVal method As String, ParamArray args() As Object) As Object
         Return target.GetType().GetMethod(method, BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).Invoke(target, args)
     End Function
