@@ -131,7 +131,8 @@ Module Start
                                 Directory.CreateDirectory(Common.BaseDir & "\Updates")
                             End If
                             File.Copy(Sources(0), Common.BaseDir & "\Updates\" & strNameFile, True)
-                            Sources = Directory.GetFiles(appInstallDirUpdate & "\Updates\TImg")
+                            ' A package without pictures has no TImg folder.
+                            If Directory.Exists(appInstallDirUpdate & "\Updates\TImg") Then Sources = Directory.GetFiles(appInstallDirUpdate & "\Updates\TImg") Else Sources = New String() {}
                             If Sources.Length > 0 Then
                                 If Not Directory.Exists(Common.BaseDir & "\Updates\TImg") Then
                                     Directory.CreateDirectory(Common.BaseDir & "\Updates\TImg")
@@ -189,7 +190,9 @@ Module Start
                         Directory.CreateDirectory(Common.BaseDir & "\TImg")
                     End If
                     If Directory.Exists(appInstallDirUpdate & "\TImg\PQ_Trial") Then
-                        ' Directory.Move throws if BaseDir\TImg\PQ_Trial already exists.
+                        ' Directory.Move throws if BaseDir\TImg\PQ_Trial already exists, so an earlier
+                        ' update's pictures give way to this one's.
+                        If Directory.Exists(Common.BaseDir & "\TImg\PQ_Trial") Then Directory.Delete(Common.BaseDir & "\TImg\PQ_Trial", True)
                         Directory.Move(appInstallDirUpdate & "\TImg\PQ_Trial", Common.BaseDir & "\TImg\PQ_Trial")
                     End If
                 End If
@@ -200,12 +203,12 @@ Module Start
                     Directory.Delete(appInstallDirUpdate, True)
                 End If
             Else
-                ' Deletes the first two levels of the package path, e.g. "\Storage Card\PQTest"
-                ' for a path starting with those two folders.
+                ' Deletes the package's own folder, e.g. "\Storage Card\PQTest"; its parent may
+                ' hold the application too.
                 Dim str() As String = appInstallDirUpdate.Split("\")
                 If Not str Is Nothing Then
-                    If Directory.Exists("\" & str(1) & "\" & str(2)) Then
-                        Directory.Delete("\" & str(1) & "\" & str(2), True)
+                    If Directory.Exists(appInstallDirUpdate) Then
+                        Directory.Delete(appInstallDirUpdate, True)
                     End If
                 End If
             End If

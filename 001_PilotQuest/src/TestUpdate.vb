@@ -305,7 +305,7 @@ Public Class TestUpdate
             For i As Integer = 0 To QuestCount - 1
                 If _Randomized Then
                     Randomize()
-                    oRefNum = Int((_QuestStatusList.Count - 1) * Rnd() + 0)
+                    oRefNum = Int(_QuestStatusList.Count * Rnd() + 0)
                     tmpQuestStatusList.Insert(i, _QuestStatusList.Item(oRefNum))
                     ' Removing the picked item keeps a question from being drawn twice.
                     _QuestStatusList.RemoveAt(oRefNum)
@@ -347,11 +347,14 @@ Public Class TestUpdate
         Dim Question As Question
         ' Each question is read from the database once. Grading compares against the correct IDs
         ' copied here, so a status gets them only once its question has been loaded.
+        ' A question without its row (Nothing) is not cached.
         If Not _QuestsList.Contains(intQuestID) Then
             Question = GetQuestionByID(intQuestID)
-            _QuestsList.Add(intQuestID, Question)
-            'Update CorrectAnswerIDsList
-            QuestStat.CorrectAnswerIDsList = Question.CorrectAnswerIDsList
+            If Not Question Is Nothing Then
+                _QuestsList.Add(intQuestID, Question)
+                'Update CorrectAnswerIDsList
+                QuestStat.CorrectAnswerIDsList = Question.CorrectAnswerIDsList
+            End If
         Else
             Question = _QuestsList.Item(intQuestID)
         End If
@@ -386,7 +389,7 @@ Public Class TestUpdate
                 Exit While
             End While
         End If
-        If Not dr.IsClosed Then
+        If Not dr Is Nothing AndAlso Not dr.IsClosed Then
             dr.Close()
             dr.Dispose()
         End If

@@ -101,14 +101,19 @@ Public Class UpdateTests
 
         Try
             AlTestUpdate = _objAppUpdate.Tests
-            ' Only the first package listed in the update is installed. If the list is empty, the
-            ' error is shown and loading carries on.
+            ' Only the first package listed in the update is installed. If the list is empty or
+            ' cannot be read, the error is shown and nothing is installed: the package goes, as on
+            ' a refusal.
             t = CType(AlTestUpdate(0), TestUpdate)
             Me.TestID = t.TestID
             Me.TestVersion = t.Version
             Me.TestDescription = t.Description
         Catch ex As Exception
             MessageBox.Show(ex.Message, AppHeaderName)
+            Me.DeleteUpdateDir()
+            Application.Exit()
+            Me.Dispose()
+            Exit Sub
         End Try
 
 
@@ -197,6 +202,8 @@ Public Class UpdateTests
             Cursor.Hide()
             Me.Refresh()
         End If
+        ' A database that could not be copied ended the install (CopyNewTestDB).
+        If Me.IsDisposed Then Exit Sub
 
         Try
             objUpdateDAL.CloseConnection()
@@ -270,7 +277,8 @@ Public Class UpdateTests
             End Try
 
         End If
-
+        ' A database that could not be copied ended the install (CopyNewTestDB).
+        If Me.IsDisposed Then Exit Sub
 
         Try
             ' The update folder is removed after every full install, whether the test was new or
@@ -365,6 +373,7 @@ Public Class UpdateTests
     Private Sub InsertNewTest()
         Me.InsertNewTestMT()
         Me.CopyNewTestDB()
+        If Me.IsDisposed Then Exit Sub
         Me.CopyTestPictures()
     End Sub
 
@@ -387,6 +396,10 @@ Public Class UpdateTests
             End If
         Catch ex As Exception
             MessageBox.Show("CopyTest:" & ex.Message, Common.AppHeaderName)
+            ' Without its database the test is not installed: the package stays, and the next
+            ' start installs it again over the record added here.
+            Application.Exit()
+            Me.Dispose()
         End Try
 
     End Sub

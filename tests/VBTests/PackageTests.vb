@@ -49,8 +49,8 @@ Public Class PackageTests
     ''' What the package's installer leaves: PQ_Nav (PQ_Nav.sql beside this file) and its picture in
     ''' \tmp\pqpkg-…\Updates, and both programs' install entries, with the device's "\" paths.
     ''' </summary>
-    Private Function PlacePackage(<CallerFilePath> Optional source As String = "") As String
-        Dim pkg As String = "/tmp/pqpkg-" & Guid.NewGuid().ToString("N")
+    Private Function PlacePackage(Optional ByVal pkg As String = Nothing, <CallerFilePath> Optional source As String = "") As String
+        If pkg Is Nothing Then pkg = "/tmp/pqpkg-" & Guid.NewGuid().ToString("N")
         Directory.CreateDirectory(pkg & "/Updates/TImg")
         File.WriteAllText(pkg & "/Updates/TImg/nav1.jpg", "")
         Process.Start("sqlite3", String.Format("-bail ""{0}/Updates/PQ_Nav.sdf"" "".read '{1}'"" "".read '{2}'""", pkg, Path.Combine(Path.GetDirectoryName(source), "../../001_PilotQuest/src/Data/PQ_Trial.sql"), Path.Combine(Path.GetDirectoryName(source), "PQ_Nav.sql"))).WaitForExit()
@@ -83,6 +83,52 @@ Public Class PackageTests
         Assert.False(File.Exists(dir & "/Data/PQ_Nav.sdf") Or Directory.Exists(dir & "/TImg/PQ_Nav"))
         Assert.False(New Settings.InterfaceR().CheckTestEntry("PQ_Nav"))
         Assert.Equal({"PQ_Trial"}, New ObjApp().Tests.Cast(Of Test).Select(Function(t) t.TestID))
+    End Sub
+
+    Private Shared Function SetUpdates() As List(Of String)
+        Return TestDevice.Answering(DialogResult.OK, Sub() Assert.True(GetType(Start).GetMethod("SetUpdates", BindingFlags.NonPublic Or BindingFlags.Static).Invoke(Nothing, Nothing)))
+    End Function
+
+    <Fact>
+    Public Sub Package_ComesInFromItsOwnFolderOnly()
+        ' Three levels deep, in a folder beside the application's own files.
+        Dim pkg As String = PlacePackage(dir & "/Packages/PQTest")
+        Call New Settings.Support().FirstRun()
+        Assert.Empty(SetUpdates())
+        Assert.False(Directory.Exists(pkg))
+        Assert.True(File.Exists(dir & "/Updates/PQ_Nav.sdf") And File.Exists(dir & "/Data/PilotQuest.sdf"))
+
+        ' From other storage, without pictures.
+        pkg = PlacePackage("/var/tmp/pqpkg-" & Guid.NewGuid().ToString("N"))
+        Directory.Delete(pkg & "/Updates/TImg", True)
+        Assert.Empty(SetUpdates())
+        Assert.False(Directory.Exists(pkg))
+        Assert.True(File.Exists(dir & "/Updates/PQ_Nav.sdf"))
+    End Sub
+
+    <Fact>
+    Public Sub Package_OfTheTrialReplacesItsPicturesBeforeTheFirstStart()
+        Dim pkg As String = PlacePackage()
+        Directory.CreateDirectory(pkg & "/TImg/PQ_Trial")
+        File.WriteAllText(pkg & "/TImg/PQ_Trial/new.jpg", "")
+
+        Assert.Empty(SetUpdates())
+
+        Assert.True(File.Exists(dir & "/TImg/PQ_Trial/new.jpg"))
+        Assert.False(Directory.Exists(pkg))
+    End Sub
+
+    <Fact>
+    Public Sub PackageTest_AnyQuestionMayBeDrawnFirst()
+        PilotQuest.Common.UTest = "PQ_Trial"
+        PilotQuest.Common.SQL_CE_PQDB = dir & "\Data\PQ_Trial.sdf"
+        PilotQuest.Common.objUpdateDAL = New AppObjUpdateDAL
+        ' Unfair drawing always leaves the last question read for last.
+        Dim lasts As New HashSet(Of Integer)
+        For i As Integer = 1 To 10
+            lasts.Add(New TestUpdate("PQ_Trial", 1, True, "All", "", True, 70, TimeSpan.Zero).QuestStatusList.Cast(Of QStatus).Last().QuestID)
+        Next
+        Assert.NotEqual({8}, lasts)
     End Sub
 
     <Fact>
