@@ -293,6 +293,8 @@ Public Class BaseUIObject
             objFrmTest = New TestView(False)
         Catch ex As Exception
             MsgBox("BaseUIObject:StartTest: " & ex.Message, , vbCritical)
+            ' No test view: the menu stays.
+            Exit Sub
         Finally
         End Try
         objFrmTest.ControlBox = False

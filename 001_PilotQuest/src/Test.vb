@@ -372,12 +372,15 @@ Public Class Test
         End If
         ' Questions are cached by ID, so each is read from the database once. On that first read
         ' its correct answers are copied into the QStatus. Until then the QStatus has an empty
-        ' correct list, and scoring counts the question as wrong.
+        ' correct list, and scoring counts the question as wrong. A question that failed to build
+        ' (Nothing) is not cached, so the next call reads it again.
         If Not _QuestsList.Contains(intQuestID) Then
             objQ = GetQuestionByID(intQuestID)
-            _QuestsList.Add(intQuestID, objQ)
-            'Fix it on the test object itself
-            objQstatus.CorrectAnswerIDsList = objQ.CorrectAnswerIDsList
+            If Not objQ Is Nothing Then
+                _QuestsList.Add(intQuestID, objQ)
+                'Fix it on the test object itself
+                objQstatus.CorrectAnswerIDsList = objQ.CorrectAnswerIDsList
+            End If
         Else
             objQ = _QuestsList.Item(intQuestID)
         End If
@@ -432,7 +435,7 @@ Public Class Test
                 Exit Do
             Loop
         End If
-        If drRS.IsClosed = False Then
+        If Not drRS Is Nothing AndAlso drRS.IsClosed = False Then
             drRS.Close()
             drRS.Dispose()
         End If
@@ -609,9 +612,9 @@ Public Class Test
     Public Function Remove() As Boolean
 
         If _Base <> "" Then
-            IDAL.RemoveCTest(_TestID)
+            Return IDAL.RemoveCTest(_TestID)
         Else
-            IDAL.RemoveSTest(_TestID)
+            Return IDAL.RemoveSTest(_TestID)
         End If
     End Function
     Public Function UpdateTestSettings() As Boolean

@@ -79,7 +79,7 @@ Public Class Review
         Try
             objQuestsList = Common.objTest.QuestsList
             ' Exit Try only skips building the lists; DisplayView below still runs.
-            If objQuestsList Is Nothing Or objQuestsList.Count = 0 Then Exit Try
+            If objQuestsList Is Nothing OrElse objQuestsList.Count = 0 Then Exit Try
 
             ' Create a list of Actual CFR's
             ' Create a list of Actual SMK's
@@ -134,6 +134,7 @@ Public Class Review
     ''' <summary>
     ''' Draws the category header, then for each CFR a box, and for each SMK of that CFR a box
     ''' followed by its question links. Old controls are cleared first so this can run again.
+    ''' Returns False, drawing nothing, when no question has been loaded.
     ''' </summary>
     Private Function DisplayView() As Boolean
         Dim tempCFR As CFR
@@ -149,7 +150,7 @@ Public Class Review
             ' Taken off the form here; added back below only when the content needs scrolling.
             Me.Controls.Remove(objScrollBar)
         End If
-        If Not objQuestsList Is Nothing Or objQuestsList.Count = 0 Then
+        If Not (objQuestsList Is Nothing OrElse objQuestsList.Count = 0) Then
 
             Dim ObjReview As ReviewProcessor = New ReviewProcessor("T1", Me.ClientRectangle, intScrollPos)
 
@@ -198,9 +199,9 @@ Public Class Review
                         End With
                         objPanel.Controls.Add(SMKBox)
                         For Each tempQuest As Question In objQuestsList.Values
-                            ' A question is shown only under the group whose CFR code and SMK code
-                            ' both match its own.
-                            If tempQuest.CFRCode = tempCFR.CFRCode And tempQuest.SMKCode = tempSMK.SMKCode Then
+                            ' A question of this category is shown only under the group whose CFR
+                            ' code and SMK code both match its own.
+                            If tempQuest.CatID = _CatID And tempQuest.CFRCode = tempCFR.CFRCode And tempQuest.SMKCode = tempSMK.SMKCode Then
                                 Dim LabelQuestion As New CLinkLabel
                                 With LabelQuestion
                                     .ID = Trim(tempQuest.QuestID)

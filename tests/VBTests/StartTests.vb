@@ -60,4 +60,19 @@ Public Class StartTests
                  End Sub)
     End Sub
 
+    <Fact>
+    Public Sub StartTest_AViewThatCannotBeBuiltLeavesTheMenu()
+        LoadMenu(Sub(menu)
+                     Dim options As New TestOptions(1)
+                     menu.GetType().GetProperty("objFrmTestOption", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(menu, options)
+                     options.Show()
+                     objViewOption = Nothing ' the view reads its options as it is built
+
+                     Dim shown = TestDevice.Answering(DialogResult.OK, Sub() TestDevice.CallPrivate(menu, "StartTest"))
+
+                     Assert.StartsWith("BaseUIObject:StartTest: ", shown.Single())
+                     Assert.True(menu.Visible)
+                 End Sub)
+    End Sub
+
 End Class

@@ -97,6 +97,42 @@ Public Class TestTakingTests
     End Sub
 
     <Fact>
+    Public Sub Question_ThatCannotBeBuiltIsShownAsAnErrorAndNotKept()
+        TestDevice.Exec(PilotQuest.Common.SQL_CE_TestsRoot & "PQ_Trial.sdf", "CREATE TABLE q AS SELECT * FROM Questions; DROP TABLE Questions; " &
+                        "ALTER TABLE q RENAME TO Questions; UPDATE Questions SET Img = NULL WHERE QuestID = 2")
+        Dim test As Test = StartTrial(False, "All")
+        Dim question As Question = Nothing
+
+        Assert.StartsWith("Conversion from type 'DBNull'", TestDevice.Answering(DialogResult.OK, Sub() question = test.GetQuestion(2)).Single())
+
+        Assert.Null(question)
+        Assert.False(test.QuestsList.Contains(2))
+    End Sub
+
+    ' The texts of the question links in the review of category 1.
+    Private Shared Function Reviewed() As String()
+        Dim review As New Review("1")
+        Dim shown = TestDevice.Answering(DialogResult.OK, Sub() review.Show())
+        Dim links = TestDevice.FieldOf(Of Panel)(review, "objPanel")?.Controls.OfType(Of CLinkLabel).Select(Function(l) l.CText).ToArray()
+        review.Close()
+        Return shown.Concat(If(links, {})).ToArray()
+    End Function
+
+    <Fact>
+    Public Sub Review_ListsOnlyTheQuestionsOfItsCategory()
+        ' Question 4 (Meteorology) under an Air Law code.
+        TestDevice.Exec(PilotQuest.Common.SQL_CE_TestsRoot & "PQ_Trial.sdf", "UPDATE Questions SET SMKCode = 'SMK01' WHERE QuestID = 4")
+        Dim test As Test = StartTrial(False, "All")
+        Answer(test, New Dictionary(Of Integer, Integer()) From {{1, {1}}})
+
+        Assert.Equal({"1. ", "2. ", "3. "}, Reviewed().OrderBy(Function(link) link))
+
+        ' A test without loaded questions has nothing to review.
+        PilotQuest.Common.objTest = CType(PilotQuest.Common._objApp.Tests(0), Test)
+        Assert.Equal({"Review page be displayed!"}, Reviewed())
+    End Sub
+
+    <Fact>
     Public Sub Question_CarriesItsCodesWithTheirOwnDescriptions()
         Dim question As Question = StartTrial(False, "All").GetQuestionByID(6)
         Assert.Equal({"SMK05", "Time, speed and distance", "CFR-C", "Flight planning"}, {question.SMKCode, question.SMKDescription, question.CFRCode, question.CFRDescription})
