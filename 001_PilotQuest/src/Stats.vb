@@ -126,15 +126,17 @@ Public Class Stats
 
     Private Sub btnDisplayGraph_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnDisplayGraph.Click
         If OverallCheckBox.Checked Then
-            ' Index 0 is the "Select test" placeholder, which has no test ID.
-            If testsSCBox.SelectedIndex <> 0 Then
+            ' Index 0 is the "Select test" placeholder, which has no test ID; -1 is no selection.
+            If testsSCBox.SelectedIndex > 0 Then
                 Dim objSel As New nTestChart(UTestIDs(testsSCBox.SelectedIndex - 1), objTestsArray)
                 objSel.ShowDialog()
             End If
         ElseIf CatCheckBox.Checked Then
             ' The test ID sits one position lower than the list index because of the placeholder.
-            Dim objSel As New nCatChart(UTestIDs(testsSCBox.SelectedIndex - 1), objTestsArray)
-            objSel.ShowDialog()
+            If testsSCBox.SelectedIndex > 0 Then
+                Dim objSel As New nCatChart(UTestIDs(testsSCBox.SelectedIndex - 1), objTestsArray)
+                objSel.ShowDialog()
+            End If
         Else 'Single review
             'Show the review
             Dim objCR As New CReview(dateSCbox.SelectedValue)
@@ -147,7 +149,8 @@ Public Class Stats
         ' results.
         objTestsArray = New ArrayList
         Try
-            If testsSCBox.SelectedIndex <> 0 Then
+            ' -1 comes with a cleared list (the placeholder pilot or one without tests).
+            If testsSCBox.SelectedIndex > 0 Then
                 'Get the tests for the selected user and the selected test ID:
                 objTestsArray = Common.objDAL.GetTestsByUserID(UTestIDs(testsSCBox.SelectedIndex - 1), usersSCbox.SelectedValue)
                 If UTestIDs.Count > 0 Then

@@ -459,7 +459,9 @@ Public Class TSettings
 
             Me.lblDatabaseMesage.Text = "There is no database in use at this time. Please update the database !"
 
-            Me.tbcSettings.SelectedIndex = 2
+            ' The Admin page, which holds this message, is not among the designer's tabs.
+            Me.tbcSettings.TabPages.Add(Me.tpAdmin)
+            Me.tbcSettings.SelectedTab = Me.tpAdmin
 
         Else
             Me.tbcSettings.SelectedIndex = 0
@@ -958,7 +960,7 @@ Public Class TSettings
         If Convert.ToString(Me.cmbRUsers.SelectedValue) = "0" Then
             'note: should not ever get here
 
-        ElseIf objTestsArray.Count <= 0 Then
+        ElseIf objTestsArray Is Nothing OrElse objTestsArray.Count <= 0 Then
             'List is empty
             Exit Sub
         ElseIf MessageBox.Show("Are you sure you want to remove this test?", AppHeaderName, MessageBoxButtons.YesNo, MessageBoxIcon.None, MessageBoxDefaultButton.Button1) = DialogResult.Yes Then
@@ -991,7 +993,7 @@ Public Class TSettings
         If Convert.ToString(Me.cmbRUsers.SelectedValue) = "0" Then
             'note: should not ever get here
 
-        ElseIf objTestsArray.Count <= 0 Then
+        ElseIf objTestsArray Is Nothing OrElse objTestsArray.Count <= 0 Then
             'List is empty
             Exit Sub
         ElseIf MessageBox.Show("Are you sure you want to remove all tests?", AppHeaderName, MessageBoxButtons.YesNo, MessageBoxIcon.None, MessageBoxDefaultButton.Button1) = DialogResult.Yes Then

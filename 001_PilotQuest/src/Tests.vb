@@ -281,7 +281,8 @@ Public Class Tests
         'Update here
         If (lstboxSTests.Items.Count > 0) Then
             Common.objTest = DirectCast(lstboxCTests.SelectedItem, Test)
-            RaiseEvent AddUpdateCustomTests()
+            ' With no custom test selected there is nothing to update (Nothing would add one).
+            If Not Common.objTest Is Nothing Then RaiseEvent AddUpdateCustomTests()
         Else
             MessageBox.Show("You must have a test installed!", Common.AppHeaderName)
         End If

@@ -201,6 +201,19 @@ Public Class ManageTests
     End Sub
 
     <Fact>
+    Public Sub Settings_ReviewsTabWithoutUsersDeletesNothing()
+        TestDevice.Exec(PilotQuest.Common.SQL_CE_PilotQuestDB, "DELETE FROM Users")
+        PilotQuest.Common._objApp.Users = Nothing
+        Dim form As New TSettings
+        form.Show()
+        form.tbcSettings.SelectedIndex = 3
+
+        Assert.Empty(Click(form, "btnRDelete_Click", DialogResult.Yes))
+        Assert.Empty(Click(form, "btnRDeleteAll_Click", DialogResult.Yes))
+        form.Close()
+    End Sub
+
+    <Fact>
     Public Sub Users_TheDefaultPassesOnWhenItsUserIsDeletedButTheLastOneStays()
         Assert.True(dal.AddUser("Jane Doe", "JD"))
         Assert.True(dal.UpdateUser("JD", "Jane Smith", "JS"))
