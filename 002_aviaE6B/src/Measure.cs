@@ -89,10 +89,10 @@ namespace aviaE6B
 				String s = value;
 				// A lone minus sign, as typed before the digits, reads as zero.
 				if (value == "-") { ConvertedVal = 0; return; }
-				// Lets partial input parse: "12." becomes "12", and "05" or "0.5" loses one
-				// leading zero.
+				// Lets partial input parse: "12." becomes "12", "05" or "0.5" loses one leading
+				// zero, and "0." becomes "0".
 				if (value.EndsWith(".")) { s = value.Substring(0, value.Length - 1);}
-				if (value.StartsWith("0") && value != "0") { s = value.Substring(1, value.Length - 1);}
+				if (s.StartsWith("0") && s != "0") { s = s.Substring(1, s.Length - 1);}
 				// Non-numeric text throws FormatException and leaves the value unchanged.
 				ConvertedVal = Convert.ToDouble(s);
 			}
@@ -232,7 +232,7 @@ namespace aviaE6B
 				String s = value;
 				if (value == "-") { ConvertedVal = 0; return;}
 				if (value.EndsWith(".")) { s = value.Substring(0, value.Length - 1);}
-				if (value.StartsWith("0") && value != "0") { s = value.Substring(1, value.Length - 1);}
+				if (s.StartsWith("0") && s != "0") { s = s.Substring(1, s.Length - 1);}
 				// Parsed as float, so input beyond about seven significant digits is rounded.
 				ConvertedVal = Single.Parse(s);
 			}
@@ -350,7 +350,7 @@ namespace aviaE6B
 				String s = value;
 				if (value == "-") { ConvertedVal = 0; return;}
 				if (value.EndsWith(".")) { s = value.Substring(0, value.Length - 1);}
-				if (value.StartsWith("0") && value != "0") { s = value.Substring(1, value.Length - 1);}
+				if (s.StartsWith("0") && s != "0") { s = s.Substring(1, s.Length - 1);}
 				ConvertedVal = Single.Parse(s);
 			}
 		}
@@ -386,7 +386,7 @@ namespace aviaE6B
 				String s = value;
 				if (value == "-") { ConvertedVal = 0; return;}
 				if (value.EndsWith(".")) { s = value.Substring(0, value.Length - 1);}
-				if (value.StartsWith("0") && value != "0") { s = value.Substring(1, value.Length - 1);}
+				if (s.StartsWith("0") && s != "0") { s = s.Substring(1, s.Length - 1);}
 				ConvertedVal = Single.Parse(s);
 			}
 		}

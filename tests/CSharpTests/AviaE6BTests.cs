@@ -194,6 +194,12 @@ namespace CSharpTests
 			Assert.Equal("185.2", new Speed { Val = 100, MsUnit = 1 }.DisplayValue);
 			Assert.Equal("76", new Bar { Val = 29.92, MsUnit = 1 }.DisplayValue);
 			Assert.False(new Speed().Compatible(new Distance()));
+			// A zero and a point, as typed before the decimals, read as zero.
+			foreach (Unit u in new Unit[] { new Distance { Val = 7 }, new Bar { Val = 7 }, new Temperature { Val = 7 }, new Hybrid { Val = 7 } })
+			{
+				u.DisplayValue = "0.";
+				Assert.Equal(0, u.Val, 4);
+			}
 		}
 
 		[Fact]
