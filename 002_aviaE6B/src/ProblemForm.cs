@@ -424,29 +424,30 @@ namespace aviaE6B
 				problemDef.LastComputed = problem.LastComputed;
 			problem = problemDef;
 
-			// Clearing the lists restarts the control indices at 0 for the new problem's fields.
+			// The rows sit on their problem's panel. Clearing the lists restarts the control indices
+			// at 0 for the new problem's fields.
 			foreach (Control label in problemLabels)
-				this.Controls.Remove (label);
+				label.Parent.Controls.Remove (label);
 			problemLabels.Clear ();
 
 			foreach (Control arrow in problemArrows)
-				this.Controls.Remove (arrow);
+				arrow.Parent.Controls.Remove (arrow);
 			problemArrows.Clear ();
 
 			foreach (Control inputBox in problemInputs)
-				this.Controls.Remove (inputBox);
+				inputBox.Parent.Controls.Remove (inputBox);
 			problemInputs.Clear ();
 
 			foreach (Control measureBox in problemMeasures)
-				this.Controls.Remove (measureBox);
+				measureBox.Parent.Controls.Remove (measureBox);
 			problemMeasures.Clear ();
 
 			foreach (Control memoryButton in problemMemoryButtons)
-				this.Controls.Remove (memoryButton);
+				memoryButton.Parent.Controls.Remove (memoryButton);
 			problemMemoryButtons.Clear ();
 
 			foreach (Control memoryArrow in problemMemoryArrowDown)
-				this.Controls.Remove (memoryArrow);
+				memoryArrow.Parent.Controls.Remove (memoryArrow);
 			problemMemoryArrowDown.Clear ();
 
 			//fill in panels

@@ -231,6 +231,22 @@ namespace CSharpTests
 		}
 
 		[Fact]
+		public void ProblemDownArrow_ShowsTheProblemAgainWithOnlyItsOwnRows()
+		{
+			var av = new AVCalculator("", "", "", 0);
+			ProblemForm form = Open(av, "DIST FLN");
+			Open(av, "GS");
+			Press(form, "ProblemDownArrow");
+			Assert.Equal("DIST FLN", TestDevice.Field<ProblemDef>(form, "problem").Name);
+			int rows = TestDevice.Field<ChildPanel[]>(form, "ProblemPanels").Where(p => p != null).Sum(p => p.Controls.OfType<IndexLabelPanel>().Count());
+			Assert.Equal(2 * 3, rows);
+			// The down arrow has no disabled image: disabled, it draws its caption only.
+			var arrow = new CustomButton("", CustomButton.bgdownarrow, System.Drawing.Color.Black) { Size = new System.Drawing.Size(21, 19) };
+			arrow.Enabled = false;
+			Assert.False(Draws(arrow, System.Drawing.Color.Green));
+		}
+
+		[Fact]
 		public void RollingPanel_ShowsOnePanelAndCyclesOnItsButton()
 		{
 			var panels = new ChildPanel[4];
