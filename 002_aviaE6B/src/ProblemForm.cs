@@ -1402,9 +1402,17 @@ namespace aviaE6B
 			}
 			catch
 			{
-				// A remainder that cannot be parsed also loses its last character. For example,
-				// "-5" becomes "-", which fails to parse and becomes "".
-				currentEntry.Remove(currentEntry.Length - 1, 1);
+				// Time text is parsed only when committed, so it keeps its remainder. Otherwise a
+				// remainder that cannot be parsed also loses its last character. For example,
+				// "-5" becomes "-", which fails to parse and becomes "", an operand of 0.
+				if (CalcState == 0)
+				{
+					currentEntry.Remove(currentEntry.Length - 1, 1);
+					if (currentEntry.Length == 0 && opValue == '=')
+						leftValue = 0;
+					else if (currentEntry.Length == 0)
+						rightValue = 0;
+				}
 			}
 			this.displayBox.Text = currentEntry.ToString();
 		}
@@ -1543,7 +1551,7 @@ namespace aviaE6B
 						rightValue = 1;
 
 				if (opValue == '^')
-					if (car == 0)
+					if (car == 1)
 						rightValue = 0;
 
 
@@ -1588,7 +1596,7 @@ namespace aviaE6B
 						rightValue = 1;
 				
 				if (opValue == '^')
-					if (car == 0)
+					if (car == 1)
 						rightValue = 0;
 
 
@@ -1632,7 +1640,7 @@ namespace aviaE6B
 						rightValue = 1;
 
 				if (opValue == '^')
-					if (car == 0)
+					if (car == 1)
 						rightValue = 0;
 
 
@@ -1676,7 +1684,7 @@ namespace aviaE6B
 						rightValue = 1;
 
 				if (opValue == '^')
-					if (car == 0)
+					if (car == 1)
 						rightValue = 0;
 
 
@@ -1782,9 +1790,11 @@ namespace aviaE6B
 			}
 			else
 			{
-				if (opValue == '*' || opValue == '/')
+				// With no operand typed after the pending operator, 1 (for * and /) or 0 stands
+				// in for it; a typed operand is kept.
+				if (car == 1 && (opValue == '*' || opValue == '/'))
 					rightValue = 1;
-				else if(opValue != '^')
+				else if(car == 1 && opValue != '^')
 					rightValue = 0;
 
 				if (opValue != '=')
@@ -1955,11 +1965,11 @@ namespace aviaE6B
 			}
 			else
 			{
-				if (opValue == '*' || opValue == '/')
+				if (car == 1 && (opValue == '*' || opValue == '/'))
 					rightValue = 1;
 
 				if (opValue == '^')
-					if (car == 0)
+					if (car == 1)
 						rightValue = 0;
 
 
@@ -2206,12 +2216,12 @@ namespace aviaE6B
 		}
 
 		/// <summary>
-		/// Stores the parsed entry in mem as a plain number with no unit.
+		/// Stores the parsed entry in mem as a plain number with no unit; an empty entry counts as 0.
 		/// </summary>
 		private void buttonMP_Click(object sender, System.EventArgs e)
 		{
             if(ActiveDisplayIndex == -1) return;
-			mem.Add (Convert.ToDouble(currentEntry.ToString()));
+			mem.Add (currentEntry.Length > 0 ? Convert.ToDouble(currentEntry.ToString()) : 0);
 			SetMemVisibility();
 		}
 

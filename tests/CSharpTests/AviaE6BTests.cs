@@ -35,9 +35,12 @@ namespace CSharpTests
 				Press(form, Key(c));
 		}
 
-		// The keypad key that types c; C clears the entry.
+		// The keypad key that types c; C clears the entry, < is backspace, ~ the sign and M is M+.
 		static string Key(char c)
 		{
+			int op = "*/+-^%=<~M".IndexOf(c);
+			if (op >= 0)
+				return new[] { "buttonMul", "buttondiv", "buttonAdd", "buttonMin", "btnxy", "btnPercent", "buttoneq", "btnBackspace", "buttonSign", "buttonMP" }[op];
 			return c == ':' ? "btn2points" : c == '.' ? "buttonDot" : c == 'C' ? "buttonClear" : "button" + c;
 		}
 
@@ -115,6 +118,30 @@ namespace CSharpTests
 			Assert.Equal(new[] { "Invalid format.Format required for HMS: HH:MM:SS" }, shown);
 			Assert.Equal("20", Box(form, 1).Text);
 			form.Hide();
+		}
+
+		[Fact]
+		public void Keypad_ChainsOperatorsAndEditsItsEntry()
+		{
+			var av = new AVCalculator("", "", "", 0);
+			ProblemForm form = Open(av, "DIST FLN");
+			var cases = new[]
+			{
+				new[] { "C2*3^2=", "36" }, new[] { "C2+3^2=", "25" },	// x^y keeps the operand typed before it
+				new[] { "C4*5%10=", "2" },	// and so does %
+				new[] { "C2^3+1=", "9" },	// an operator keeps the exponent just typed
+				new[] { "C5~<+3=", "3" },	// backspace emptying "-5" leaves an operand of 0
+			};
+			foreach (var c in cases)
+			{
+				Enter(form, 0, c[0]);
+				Assert.Equal(c[1], Box(form, 0).Text);
+			}
+			Enter(form, 0, "CM");
+			Assert.Equal(new[] { 1.0, 0 }, new[] { av.mem.Count, av.mem.Recall() });
+			// Backspace on a time takes one character.
+			Enter(form, 1, "01:30:00<");
+			Assert.Equal("01:30:0", Box(form, 1).Text);
 		}
 
 		[Fact]
