@@ -550,12 +550,15 @@ Text = "Calculator";
 	private void buttonEXP_Click(object sender, System.EventArgs e)
 	{
 		rightValue = Math.Exp( rightValue );
+		currentEntry.Remove( 0 , currentEntry.Length );
+		currentEntry.Append( rightValue.ToString() );
 		displayBox.Text = rightValue.ToString();
 	}
 
 	private void button10_Click(object sender, System.EventArgs e)
 	{
-		mem.Add(Convert.ToDouble(currentEntry.ToString()));
+		// An empty entry, before any digit or after CE, counts as 0.
+		mem.Add(currentEntry.Length > 0 ? Convert.ToDouble(currentEntry.ToString()) : 0);
 		mem.FillCombo(comboBox1);
 	}
     
@@ -633,8 +636,9 @@ Text = "Calculator";
 
 	private void buttonDot_Click(object sender, System.EventArgs e)
 	{
-		// Puts a leading zero in front, so ".5" is entered as "0.5".
-		if (rightValue==0)
+		// Puts a leading zero in front, so ".5" is entered as "0.5", also when the point starts a
+		// new operand after an operator or '='.
+		if (rightValue==0 || (opValue != '0' && car==1))
 		{AddDigit('0');}
 		AddDigit('.');
 	}
@@ -681,25 +685,30 @@ Text = "Calculator";
 
 	private void buttonCHS_Click(object sender, System.EventArgs e)
 	{
-		rightValue = -rightValue;
+		// After '=' the display shows the result in leftValue, so that is the value negated.
+		if (opValue == '=')
+			leftValue = -leftValue;
+		else
+			rightValue = -rightValue;
         if (currentEntry.Length==0)
             return;
 
-		if (rightValue>0)
+		if ((opValue == '=' ? leftValue : rightValue)>0)
 			currentEntry.Remove(0,1);
 		else
 			currentEntry.Insert(0,"-");
 
-		displayBox.Text = rightValue.ToString();
+		displayBox.Text = (opValue == '=' ? leftValue : rightValue).ToString();
 	}
 
 	private void buttonPlus_Click(object sender, System.EventArgs e)
 	{
 		if (opValue != '+' && opValue != '0')
 		{
-			// A new operand was typed (the text no longer equals leftValue), so the pending
-			// operator is applied first. Example: 8 * 2 + gives leftValue 16 and rightValue 0.
-			if (leftValue !=Convert.ToDouble(currentEntry.ToString()) || leftValue == rightValue)
+			// A new operand was typed (the text no longer equals leftValue; an entry emptied by
+			// CE counts as 0), so the pending operator is applied first. Example: 8 * 2 + gives
+			// leftValue 16 and rightValue 0.
+			if (leftValue !=(currentEntry.Length > 0 ? Convert.ToDouble(currentEntry.ToString()) : 0) || leftValue == rightValue)
 			{
 				leftValue = operation( opValue );
 				rightValue = 0;
@@ -741,7 +750,7 @@ Text = "Calculator";
 	{
 		if (opValue != '-' && opValue != '0')
 		{
-			if (leftValue !=Convert.ToDouble(currentEntry.ToString()) || leftValue == rightValue)
+			if (leftValue !=(currentEntry.Length > 0 ? Convert.ToDouble(currentEntry.ToString()) : 0) || leftValue == rightValue)
 			{
 				leftValue = operation( opValue );
 				rightValue = 0;
@@ -778,7 +787,7 @@ Text = "Calculator";
 	{
 		if (opValue != '*' && opValue != '0')
 		{
-			if (leftValue !=Convert.ToDouble(currentEntry.ToString()) || leftValue == rightValue)
+			if (leftValue !=(currentEntry.Length > 0 ? Convert.ToDouble(currentEntry.ToString()) : 0) || leftValue == rightValue)
 			{
 				leftValue = operation( opValue );
 				rightValue = 0;
@@ -815,7 +824,7 @@ Text = "Calculator";
 	{
 		if (opValue != '/' && opValue != '0')
 		{
-			if (leftValue !=Convert.ToDouble(currentEntry.ToString()) || leftValue == rightValue)
+			if (leftValue !=(currentEntry.Length > 0 ? Convert.ToDouble(currentEntry.ToString()) : 0) || leftValue == rightValue)
 			{
 				leftValue = operation( opValue );
 				rightValue = 0;
@@ -876,10 +885,11 @@ Text = "Calculator";
 	{
 
 		// The base moves to leftValue and '^' replaces any pending operator without applying it.
-		// The exponent is typed next and applied by '=' or another operator.
+		// The exponent is typed next, as a new entry, and applied by '=' or another operator.
 		leftValue = rightValue;
 		opValue = '^';
 		rightValue = 0;
+		car = 1;
         displayBox.Text = "0";
 	}
 
@@ -916,6 +926,8 @@ Text = "Calculator";
 	{
 		rightValue=AsRadians(rightValue);
 		rightValue = Math.Sin(rightValue) ;
+		currentEntry.Remove( 0 , currentEntry.Length );
+		currentEntry.Append( rightValue.ToString() );
 		displayBox.Text = rightValue.ToString();
 	}
 
@@ -923,6 +935,8 @@ Text = "Calculator";
 	{
 		rightValue=AsRadians(rightValue);
 		rightValue = Math.Cos(rightValue) ;
+		currentEntry.Remove( 0 , currentEntry.Length );
+		currentEntry.Append( rightValue.ToString() );
 		displayBox.Text = rightValue.ToString();
 	}
 
@@ -930,6 +944,8 @@ Text = "Calculator";
 	{
 		rightValue=AsRadians(rightValue);
 		rightValue = Math.Tan(rightValue) ;
+		currentEntry.Remove( 0 , currentEntry.Length );
+		currentEntry.Append( rightValue.ToString() );
 		displayBox.Text = rightValue.ToString();
 
 	}
@@ -938,6 +954,8 @@ Text = "Calculator";
 	{
 		rightValue = Math.Asin(rightValue);
         rightValue = FromRadians(rightValue);
+		currentEntry.Remove( 0 , currentEntry.Length );
+		currentEntry.Append( rightValue.ToString() );
 		displayBox.Text = rightValue.ToString();
 	}
 
@@ -945,6 +963,8 @@ Text = "Calculator";
 	{
 		rightValue = Math.Acos(rightValue);
         rightValue = FromRadians(rightValue);
+		currentEntry.Remove( 0 , currentEntry.Length );
+		currentEntry.Append( rightValue.ToString() );
 		displayBox.Text = rightValue.ToString();
 	}
 
@@ -952,6 +972,8 @@ Text = "Calculator";
 	{
 		rightValue = Math.Atan(rightValue);
         rightValue = FromRadians(rightValue);
+		currentEntry.Remove( 0 , currentEntry.Length );
+		currentEntry.Append( rightValue.ToString() );
 		displayBox.Text = rightValue.ToString();
 
 	}
@@ -959,12 +981,16 @@ Text = "Calculator";
 	private void buttonLn_Click(object sender, System.EventArgs e)
 	{
 		rightValue = Math.Log( rightValue );
+		currentEntry.Remove( 0 , currentEntry.Length );
+		currentEntry.Append( rightValue.ToString() );
 		displayBox.Text = rightValue.ToString();
 	}
 
 	private void buttonSqrt_Click(object sender, System.EventArgs e)
 	{
 		rightValue = Math.Sqrt( rightValue );
+		currentEntry.Remove( 0 , currentEntry.Length );
+		currentEntry.Append( rightValue.ToString() );
 		displayBox.Text = rightValue.ToString();
 	}
 

@@ -348,6 +348,30 @@ namespace CSharpTests
 		}
 
 		[Fact]
+		public void StandardCalc_ChainsOperatorsAndStoresWhatItShows()
+		{
+			var calc = new StandardCalc();
+			Func<string, string> keys = k =>
+			{
+				foreach (char c in k)
+				{
+					int op = "+-*^=.~<CSr".IndexOf(c);
+					Press(calc, op < 0 ? "button" + c : new[] { "buttonPlus", "buttonMinus", "buttonMult", "buttonPow", "buttonEnter", "buttonDot", "buttonCHS", "buttonCE", "buttonClear", "button10", "buttonSqrt" }[op]);
+				}
+				return TestDevice.Field<TextBox>(calc, "displayBox").Text;
+			};
+			Assert.Equal("9", keys("C2+3^2="));	// the exponent starts a new entry
+			Assert.Equal("5.5", keys("C5+.5="));	// a point first starts "0."
+			Assert.Equal("-5", keys("C2+3=~"));	// the sign changes the result shown
+			Assert.Equal("-4", keys("+1="));
+			Assert.Equal("3", keys("C8*2<+3="));	// CE emptying the entry leaves an operand of 0
+			keys("CS");	// Store with nothing typed stores 0
+			Assert.Equal(new[] { 1.0, 0 }, new[] { calc.mem.Count, calc.mem.Recall() });
+			keys("C9rS");	// Store keeps the root shown, not the 9 typed
+			Assert.Equal(3, calc.mem.Recall());
+		}
+
+		[Fact]
 		public void WeightArmMoment_SavesAndDeletesPositionsWithTotalsAndCG()
 		{
 			var av = new AVCalculator("", "", "", 0);
