@@ -305,6 +305,9 @@ namespace aviaE6B
 		
 		void radioARM_CheckedChanged(object sender, System.EventArgs e)
 		{
+			// The box's number was read as the other mode's value, so it is cleared for the new
+			// one rather than shown over a value it does not hold.
+			textBox1.Text = "";
 			if (radioARM.Checked)
 			{
 				label6.Text = "ARM";

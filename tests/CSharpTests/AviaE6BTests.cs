@@ -395,6 +395,15 @@ namespace CSharpTests
 			TestDevice.Field<DataGrid>(arm, "dataGrid1").CurrentRowIndex = 1;
 			TestDevice.Call(arm, "panelDelete_Click", null, EventArgs.Empty);
 			Assert.Equal(new[] { "170", "6800", "40" }, Numbers(total.Text, cg.Text));
+
+			// An arm typed before a switch to MOMENT is not saved as a moment of 0.
+			arm.SetFields(p);
+			TestDevice.Field<ComboBox>(arm, "comboBox2").SelectedIndex = 1;
+			TestDevice.Call(arm, "OnChangeValueMemWeight", new IndexedMenuItem(0), EventArgs.Empty);
+			TestDevice.Call(arm, "OnChangeValueMemVal", new IndexedMenuItem(1), EventArgs.Empty);
+			TestDevice.Field<RadioButton>(arm, "radioMOM").Checked = true;
+			var shown = TestDevice.Answering(DialogResult.OK, () => TestDevice.Call(arm, "panelSave_Click", null, EventArgs.Empty));
+			Assert.Equal(new[] { "Please enter the moment!" }, shown);
 			arm.Hide();
 		}
 
