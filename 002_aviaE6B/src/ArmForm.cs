@@ -242,8 +242,9 @@ namespace aviaE6B
 		{
 			this.Controls.Remove(this.dataGrid1);
 			// Under Mono a removed grid still follows the position of the list it showed, and fails
-			// when that list has grown or shrunk since; it lets go of the list here.
+			// when that list has grown or shrunk since; it lets go of the list here and is disposed.
 			this.dataGrid1.DataSource = null;
+			this.dataGrid1.Dispose();
 			
 			this.dataGrid1 = new System.Windows.Forms.DataGrid();
 			this.Controls.Add(this.dataGrid1);

@@ -19,7 +19,10 @@ namespace aviaE6B {
 		}
 
 		protected override void Dispose( bool disposing ) {
-			// Clean up any resources being used.
+			// Clean up any resources being used. The image list is in no container, so it is
+			// disposed here.
+			if (disposing)
+				imageList1.Dispose();
 			base.Dispose( disposing );
 		}
 

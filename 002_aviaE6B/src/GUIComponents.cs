@@ -66,7 +66,7 @@ namespace aviaE6B
 			g.DrawImage(ImageBack, new Rectangle(0, 0, width + cornerDiam + 5, height + cornerDiam + 5),
 			            new Rectangle(0, 0, ImageBack.Width, ImageBack.Height), GraphicsUnit.Pixel);
 			g.DrawImage(ImageBack, new Rectangle(0, 0, width, height), new Rectangle(0, 0, ImageBack.Width, ImageBack.Height), GraphicsUnit.Pixel);
-			g.DrawRectangle(new Pen(Color.Black),new Rectangle(0,0,width,height));
+			g.DrawRectangle(Pens.Black,new Rectangle(0,0,width,height));
 			SizeF size = args.Graphics.MeasureString(text, font);
 			if (mainBrush == null) {
 				mainBrush = new SolidBrush(penColor); 
