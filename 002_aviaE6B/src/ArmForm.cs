@@ -242,8 +242,9 @@ namespace aviaE6B
 		{
 			this.Controls.Remove(this.dataGrid1);
 			// Under Mono a removed grid still follows the position of the list it showed, and fails
-			// when that list has grown or shrunk since; it lets go of the list here.
+			// when that list has grown or shrunk since; it lets go of the list here and is disposed.
 			this.dataGrid1.DataSource = null;
+			this.dataGrid1.Dispose();
 			
 			this.dataGrid1 = new System.Windows.Forms.DataGrid();
 			this.Controls.Add(this.dataGrid1);
@@ -305,6 +306,9 @@ namespace aviaE6B
 		
 		void radioARM_CheckedChanged(object sender, System.EventArgs e)
 		{
+			// The box's number was read as the other mode's value, so it is cleared for the new
+			// one rather than shown over a value it does not hold.
+			textBox1.Text = "";
 			if (radioARM.Checked)
 			{
 				label6.Text = "ARM";

@@ -35,9 +35,12 @@ namespace CSharpTests
 				Press(form, Key(c));
 		}
 
-		// The keypad key that types c; C clears the entry.
+		// The keypad key that types c; C clears the entry, < is backspace, ~ the sign and M is M+.
 		static string Key(char c)
 		{
+			int op = "*/+-^%=<~M".IndexOf(c);
+			if (op >= 0)
+				return new[] { "buttonMul", "buttondiv", "buttonAdd", "buttonMin", "btnxy", "btnPercent", "buttoneq", "btnBackspace", "buttonSign", "buttonMP" }[op];
 			return c == ':' ? "btn2points" : c == '.' ? "buttonDot" : c == 'C' ? "buttonClear" : "button" + c;
 		}
 
@@ -118,6 +121,30 @@ namespace CSharpTests
 		}
 
 		[Fact]
+		public void Keypad_ChainsOperatorsAndEditsItsEntry()
+		{
+			var av = new AVCalculator("", "", "", 0);
+			ProblemForm form = Open(av, "DIST FLN");
+			var cases = new[]
+			{
+				new[] { "C2*3^2=", "36" }, new[] { "C2+3^2=", "25" },	// x^y keeps the operand typed before it
+				new[] { "C4*5%10=", "2" },	// and so does %
+				new[] { "C2^3+1=", "9" },	// an operator keeps the exponent just typed
+				new[] { "C5~<+3=", "3" },	// backspace emptying "-5" leaves an operand of 0
+			};
+			foreach (var c in cases)
+			{
+				Enter(form, 0, c[0]);
+				Assert.Equal(c[1], Box(form, 0).Text);
+			}
+			Enter(form, 0, "CM");
+			Assert.Equal(new[] { 1.0, 0 }, new[] { av.mem.Count, av.mem.Recall() });
+			// Backspace on a time takes one character.
+			Enter(form, 1, "01:30:00<");
+			Assert.Equal("01:30:0", Box(form, 1).Text);
+		}
+
+		[Fact]
 		public void Problems_ComputeTheirResults()
 		{
 			var av = new AVCalculator("", "", "", 0);
@@ -194,6 +221,12 @@ namespace CSharpTests
 			Assert.Equal("185.2", new Speed { Val = 100, MsUnit = 1 }.DisplayValue);
 			Assert.Equal("76", new Bar { Val = 29.92, MsUnit = 1 }.DisplayValue);
 			Assert.False(new Speed().Compatible(new Distance()));
+			// A zero and a point, as typed before the decimals, read as zero.
+			foreach (Unit u in new Unit[] { new Distance { Val = 7 }, new Bar { Val = 7 }, new Temperature { Val = 7 }, new Hybrid { Val = 7 } })
+			{
+				u.DisplayValue = "0.";
+				Assert.Equal(0, u.Val, 4);
+			}
 		}
 
 		[Fact]
@@ -222,6 +255,22 @@ namespace CSharpTests
 			Assert.Equal("9", Box(form, 0).Text);
 			Enter(form, 1, "");
 			Assert.Equal(0, pages.ActiveProblem);
+		}
+
+		[Fact]
+		public void ProblemDownArrow_ShowsTheProblemAgainWithOnlyItsOwnRows()
+		{
+			var av = new AVCalculator("", "", "", 0);
+			ProblemForm form = Open(av, "DIST FLN");
+			Open(av, "GS");
+			Press(form, "ProblemDownArrow");
+			Assert.Equal("DIST FLN", TestDevice.Field<ProblemDef>(form, "problem").Name);
+			int rows = TestDevice.Field<ChildPanel[]>(form, "ProblemPanels").Where(p => p != null).Sum(p => p.Controls.OfType<IndexLabelPanel>().Count());
+			Assert.Equal(2 * 3, rows);
+			// The down arrow has no disabled image: disabled, it draws its caption only.
+			var arrow = new CustomButton("", CustomButton.bgdownarrow, System.Drawing.Color.Black) { Size = new System.Drawing.Size(21, 19) };
+			arrow.Enabled = false;
+			Assert.False(Draws(arrow, System.Drawing.Color.Green));
 		}
 
 		[Fact]
@@ -299,6 +348,30 @@ namespace CSharpTests
 		}
 
 		[Fact]
+		public void StandardCalc_ChainsOperatorsAndStoresWhatItShows()
+		{
+			var calc = new StandardCalc();
+			Func<string, string> keys = k =>
+			{
+				foreach (char c in k)
+				{
+					int op = "+-*^=.~<CSr".IndexOf(c);
+					Press(calc, op < 0 ? "button" + c : new[] { "buttonPlus", "buttonMinus", "buttonMult", "buttonPow", "buttonEnter", "buttonDot", "buttonCHS", "buttonCE", "buttonClear", "button10", "buttonSqrt" }[op]);
+				}
+				return TestDevice.Field<TextBox>(calc, "displayBox").Text;
+			};
+			Assert.Equal("9", keys("C2+3^2="));	// the exponent starts a new entry
+			Assert.Equal("5.5", keys("C5+.5="));	// a point first starts "0."
+			Assert.Equal("-5", keys("C2+3=~"));	// the sign changes the result shown
+			Assert.Equal("-4", keys("+1="));
+			Assert.Equal("3", keys("C8*2<+3="));	// CE emptying the entry leaves an operand of 0
+			keys("CS");	// Store with nothing typed stores 0
+			Assert.Equal(new[] { 1.0, 0 }, new[] { calc.mem.Count, calc.mem.Recall() });
+			keys("C9rS");	// Store keeps the root shown, not the 9 typed
+			Assert.Equal(3, calc.mem.Recall());
+		}
+
+		[Fact]
 		public void WeightArmMoment_SavesAndDeletesPositionsWithTotalsAndCG()
 		{
 			var av = new AVCalculator("", "", "", 0);
@@ -322,6 +395,15 @@ namespace CSharpTests
 			TestDevice.Field<DataGrid>(arm, "dataGrid1").CurrentRowIndex = 1;
 			TestDevice.Call(arm, "panelDelete_Click", null, EventArgs.Empty);
 			Assert.Equal(new[] { "170", "6800", "40" }, Numbers(total.Text, cg.Text));
+
+			// An arm typed before a switch to MOMENT is not saved as a moment of 0.
+			arm.SetFields(p);
+			TestDevice.Field<ComboBox>(arm, "comboBox2").SelectedIndex = 1;
+			TestDevice.Call(arm, "OnChangeValueMemWeight", new IndexedMenuItem(0), EventArgs.Empty);
+			TestDevice.Call(arm, "OnChangeValueMemVal", new IndexedMenuItem(1), EventArgs.Empty);
+			TestDevice.Field<RadioButton>(arm, "radioMOM").Checked = true;
+			var shown = TestDevice.Answering(DialogResult.OK, () => TestDevice.Call(arm, "panelSave_Click", null, EventArgs.Empty));
+			Assert.Equal(new[] { "Please enter the moment!" }, shown);
 			arm.Hide();
 		}
 
