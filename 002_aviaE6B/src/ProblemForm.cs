@@ -1192,6 +1192,9 @@ namespace aviaE6B
 					{
 						currentEntry.Remove(0, currentEntry.Length);
 					}
+					// A separator that starts an operand gets its leading zero, so ".5" is "0.5".
+					if (currentEntry.Length == 0 && c == CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator.ToCharArray()[0])
+						currentEntry.Append('0');
 					currentEntry.Append(c);
 					// Each key is parsed at once in the current culture. A key that makes the text
 					// unparsable, such as a second decimal separator, is removed again.

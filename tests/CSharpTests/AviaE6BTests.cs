@@ -131,6 +131,7 @@ namespace CSharpTests
 				new[] { "C4*5%10=", "2" },	// and so does %
 				new[] { "C2^3+1=", "9" },	// an operator keeps the exponent just typed
 				new[] { "C5~<+3=", "3" },	// backspace emptying "-5" leaves an operand of 0
+				new[] { "C2+.5=", "2.5" },	// a point that starts an operand keeps it
 			};
 			foreach (var c in cases)
 			{
