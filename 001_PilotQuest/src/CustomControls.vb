@@ -23,7 +23,8 @@ Public Class CustomButton
     End Sub
     ''' <summary>
     ''' Only the ButtonGraphics constructors fill bkActiveButton, bkPushedButton and
-    ''' bkDisabledButton, which the mouse and enabled handlers copy into ImageBack.
+    ''' bkDisabledButton, which the mouse and enabled handlers copy into ImageBack; a button
+    ''' built without them keeps its one image.
     ''' </summary>
     Public Sub New(ByVal txt As String, ByVal imagBck As Image)
         Me.New(txt)
@@ -99,7 +100,7 @@ Public Class CustomButton
         s.Play()
     End Sub
     Public Sub CustomButton_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MyBase.MouseDown
-        Me.ImageBack = Me.bkPushedButton
+        Me.ImageBack = If(Me.bkPushedButton, Me.ImageBack)
         Me.penColor = Color.FromArgb(11, 136, 168)
 
         Me.Refresh()
@@ -115,7 +116,7 @@ Public Class CustomButton
         ' Only an enabled button goes back to the active look, so a disabled image set by
         ' EnabledChanged while the button was held stays.
         If Me.Enabled Then
-            Me.ImageBack = Me.bkActiveButton
+            Me.ImageBack = If(Me.bkActiveButton, Me.ImageBack)
             Me.penColor = Color.DarkBlue
         End If
 
@@ -127,10 +128,10 @@ Public Class CustomButton
         ' switches to the active look. Is compares references, so ImageBack must hold the very
         ' objects stored in the bk fields.
         If (Me.ImageBack Is Me.bkActiveButton Or Me.ImageBack Is Me.bkPushedButton) = True Then
-            Me.ImageBack = Me.bkDisabledButton
+            Me.ImageBack = If(Me.bkDisabledButton, Me.ImageBack)
             Me.penColor = color.fromargb(182,182,182)
         Else
-            Me.ImageBack = Me.bkActiveButton
+            Me.ImageBack = If(Me.bkActiveButton, Me.ImageBack)
             Me.penColor = Color.DarkBlue
         End If
         Me.Refresh()
@@ -372,8 +373,7 @@ Public Class CustomBox
 
     Public _NumberLines As Integer        ' // number of lines of text in label
     ''' <summary>
-    ''' Indices 0 to 40 give room for at most 41 lines; wrapping more throws
-    ''' IndexOutOfRangeException.
+    ''' WordWrapString sizes it to the text's length, the most lines a text can wrap to.
     ''' </summary>
     Private _TextLines(40) As String    '// big enough vector to hold all the text to be displayed
     Private counter As Integer  '// of lines of text in the box
@@ -566,6 +566,7 @@ Public Class CustomBox
     ''' </summary>
     Public Sub WordWrapString(ByVal g As System.Drawing.Graphics, ByVal text As String, ByVal f As Font, ByVal desWidth As Integer)
         text = text.Replace(Tab, myTAB)
+        ReDim _TextLines(text.Length)
         Dim s As String = text
         Dim sFit As String = "" ' //current probe
         Dim k As Integer = 1
@@ -589,10 +590,9 @@ Public Class CustomBox
                 sFit = s.Substring(0, k)
                 index = sFit.LastIndexOf(Lf)
 
-                ' index > 0 means a line feed at the very start of the remaining text is not a
-                ' break and stays in the next line. Only Lf splits lines, so a CrLf pair leaves
-                ' the Cr at the end of the line.
-                If index > 0 Then
+                ' A line feed at the very start of the remaining text ends an empty line. Only Lf
+                ' splits lines, so a CrLf pair leaves the Cr at the end of the line.
+                If index >= 0 Then
                     _TextLines(counter) = sFit.Substring(0, index)
                     counter += 1
                     s = s.Substring(index + 1, s.Length - (index + 1))
@@ -628,7 +628,7 @@ Public Class CustomBox
                 End If
                 sFit = s.Substring(0, k)
                 index = sFit.LastIndexOf(Lf)
-                If index > 0 Then
+                If index >= 0 Then
                     _TextLines(counter) = sFit.Substring(0, index)
                     counter += 1
                     s = s.Substring(index + 1, (s.Length - (index + 1)))

@@ -166,6 +166,8 @@ Public Class ReviewProcessor
             _PanelSize.Height = _CurrentControlLocation.Y
             _ScrollBar = True
         End If
+        g.Dispose()
+        bmpTemp.Dispose()
     End Function
 
     Public Function ComputeControlSize(ByVal objCustomBox As CustomBox, ByVal ViewElement As String) As Size
@@ -261,7 +263,7 @@ Public Class ReviewProcessor
                 'chỉ số xuống dòng trong chuỗi trên
                 nEnterCharIdx = sLineText.LastIndexOf(Chr(13) & Chr(10))
                 'nếu chuỗi có xuống dòng
-                If (nEnterCharIdx > 0) Then
+                If (nEnterCharIdx >= 0) Then
                     nCountLine += 1
                     sText = sText.Substring(nEnterCharIdx + 2, sText.Length - (nEnterCharIdx + 2))
                     index = 0
@@ -301,7 +303,7 @@ Public Class ReviewProcessor
                 'chỉ số xuống dòng trong chuỗi trên
                 nEnterCharIdx = sLineText.LastIndexOf(Chr(13) & Chr(10))
                 'nếu chuỗi có xuống dòng
-                If (nEnterCharIdx > 0) Then
+                If (nEnterCharIdx >= 0) Then
                     nCountLine += 1
                     sText = sText.Substring(nEnterCharIdx + 2, sText.Length - (nEnterCharIdx + 2))
                     index = 0

@@ -364,7 +364,7 @@ Public Class TestScoreViewProcessor
                 'chỉ số xuống dòng trong chuỗi trên
                 nEnterCharIdx = sLineText.LastIndexOf(Chr(10))
                 'nếu chuỗi có xuống dòng
-                If (nEnterCharIdx > 0) Then
+                If (nEnterCharIdx >= 0) Then
                     nCountLine += 1
                     sText = sText.Substring(nEnterCharIdx + 1, sText.Length - (nEnterCharIdx + 1))
                     index = 0
@@ -404,7 +404,7 @@ Public Class TestScoreViewProcessor
                 'chỉ số xuống dòng trong chuỗi trên
                 nEnterCharIdx = sLineText.LastIndexOf(Chr(10))
                 'nếu chuỗi có xuống dòng
-                If (nEnterCharIdx > 0) Then
+                If (nEnterCharIdx >= 0) Then
                     nCountLine += 1
                     sText = sText.Substring(nEnterCharIdx + 1, sText.Length - (nEnterCharIdx + 1))
                     index = 0

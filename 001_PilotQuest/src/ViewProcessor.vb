@@ -363,10 +363,9 @@ Public Class ViewProcessor
                     ss = s.Substring(0, j)
                     ' Look for a new line
                     k = ss.LastIndexOf(ControlChars.Lf)
-                    ' A line feed at index 0 does not count as a break, since k must be above
-                    ' 0. Example: "ab" & Lf & "cd" counts 2 lines. A trailing line feed adds
-                    ' no line.
-                    If k > 0 Then
+                    ' A line feed anywhere, index 0 too (an empty line), ends a line. Example:
+                    ' "ab" & Lf & "cd" counts 2 lines. A trailing line feed adds no line.
+                    If k >= 0 Then
                         NrLines = NrLines + 1
                         s = s.Substring(k + 1, s.Length - (k + 1))
                         j = 0
@@ -402,7 +401,7 @@ Public Class ViewProcessor
                     ss = s.Substring(0, j)
                     ' Look for a new line
                     k = ss.LastIndexOf(ControlChars.Lf)
-                    If k > 0 Then
+                    If k >= 0 Then
                         NrLines = NrLines + 1
                         s = s.Substring(k + 1, s.Length - (k + 1))
                         j = 0

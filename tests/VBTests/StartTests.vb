@@ -41,6 +41,16 @@ Public Class StartTests
     End Sub
 
     <Fact>
+    Public Sub Button_WithOneImageKeepsItWhenPressedAndDisabled()
+        Dim button As New CustomButton("OK", New Bitmap(20, 10))
+        For Each change As Action In {Sub() TestDevice.CallPrivate(button, "CustomButton_MouseDown", button, New MouseEventArgs(MouseButtons.Left, 1, 1, 1, 0)),
+                                      Sub() button.Enabled = False, Sub() button.Enabled = True}
+            change()
+            Assert.NotNull(TestDevice.FieldOf(Of Image)(button, "ImageBack"))
+        Next
+    End Sub
+
+    <Fact>
     Public Sub LearningEnd_ClosesTheTestAndShowsTheMenuAgain()
         LoadMenu(Sub(menu)
                      Dim trial As Test = CType(PilotQuest.Common._objApp.Tests(0), Test)

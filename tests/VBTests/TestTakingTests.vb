@@ -49,6 +49,32 @@ Public Class TestTakingTests
         Assert.Equal({"1:3:100", "2:2:50", "3:3:66"}, saved.Reviews.Cast(Of ObjReview).Select(Function(r) r.CatID & ":" & r.NoQuest & ":" & r.Percentage))
     End Sub
 
+    ' Lines counted for text at a width of 100 px: by the score's and the review's layout, and
+    ' by the text box that draws it.
+    <Fact>
+    Public Sub TextLayouts_CountEmptyLinesAndLongTexts()
+        Dim font As New Font("Tahoma", 9)
+        Dim wide As String = "one two three four five six seven eight nine ten"
+        Dim score = Function(text As String) As Integer
+                        Dim layout As New TestScoreViewProcessor("T1", New Rectangle(0, 0, 240, 300))
+                        layout.GetHeightText(Graphics.FromImage(New Bitmap(1, 1)), text, font, 100)
+                        Return TestDevice.FieldOf(Of Integer)(layout, "_NrLines")
+                    End Function
+        Dim review = Function(text As String) As Integer
+                         Dim layout As New ReviewProcessor("T1", New Rectangle(0, 0, 240, 300), 0)
+                         layout.GetHeightText(Graphics.FromImage(New Bitmap(1, 1)), text, font, 100)
+                         Return TestDevice.FieldOf(Of Integer)(layout, "_NrLines")
+                     End Function
+        Dim box = Function(text As String) New CustomBox(text, Point.Empty, 100)._NumberLines
+
+        Assert.Equal({3, 2}, {score("a" & vbLf & vbLf & "b"), score(vbLf & "b")})
+        Assert.Equal(score("a" & vbLf & wide) + 1, score("a" & vbLf & vbLf & wide))
+        Assert.Equal({3, 2}, {review("a" & vbCrLf & vbCrLf & "b"), review(vbCrLf & "b")})
+        Assert.Equal(review("a" & vbCrLf & wide) + 1, review("a" & vbCrLf & vbCrLf & wide))
+        Assert.Equal({3, 2}, {box("a" & vbLf & vbLf & "b"), box(vbLf & "b")})
+        Assert.Equal(50, box(String.Join(vbLf, Enumerable.Range(1, 50))))
+    End Sub
+
     <Fact>
     Public Sub Progress_CountsAnsweredQuestionsAndNotMarks()
         Dim test As Test = StartTrial(False, "All")
