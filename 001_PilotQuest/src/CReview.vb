@@ -65,8 +65,8 @@ Partial Public Class CReview
 
 
     Private Sub DisplayTestScoreView()
-        ' Every exception in this method, including the one raised below, is caught and dropped
-        ' here. None of them reach the Load handler.
+        ' Every exception in this method, including the one raised below, is passed on to the
+        ' Load handler, which shows it and closes the form.
         Try
             Dim drCategory As SqlServerCe.SqlCeDataReader
             drCategory = IDAL.GetCategories(objDAL.GetBaseTest(objHistoryRecord.TestID))
@@ -287,7 +287,7 @@ Partial Public Class CReview
                 Throw New Exception("The view cannot be processed!")
             End If
         Catch ex As Exception
-
+            Throw
         Finally
 
         End Try

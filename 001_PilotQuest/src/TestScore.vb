@@ -64,8 +64,9 @@ Public Class TestScore
             tbarTestScore.ImageList = ImageList1
             ToolBarBtnHelp.ImageIndex = 0
             MessageBox.Show(err.Message, Common.AppHeaderName)
-            ' The form closes after any error from Load has been shown to the user.
-            Me.Close()
+            ' The form closes after any error from Load has been shown to the user, once Load has
+            ' returned: closed in Load, the shown form would be disposed before its menu is set.
+            Me.BeginInvoke(New MethodInvoker(AddressOf Close))
         Finally
 
         End Try
@@ -472,6 +473,7 @@ Public Class TestScore
             End If
 
         Catch objException As Exception
+            Throw
         Finally
 
         End Try

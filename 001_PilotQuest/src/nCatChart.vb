@@ -285,6 +285,7 @@ Public Class nCatChart
                 Throw New Exception("The view cannot be processed!")
             End If
         Catch ex As Exception
+            Throw
         Finally
 
         End Try

@@ -85,9 +85,9 @@ Public Class TopicView
         Dim offset As Int32 = 0
         objTopicRecord = Nothing
 
-        ' _Topics must hold an entry at _SelectedID. An empty list or an ID past the end makes
-        ' this index throw.
-        objTopicRecord = CType(_Topics(_SelectedID), ObjTopic)
+        ' With no entry at _SelectedID (an empty list, or an ID past the end) the record stays
+        ' Nothing and the view is not displayed.
+        If _SelectedID < _Topics.Count Then objTopicRecord = CType(_Topics(_SelectedID), ObjTopic)
         SetToolBar()
 
         ' The panel is reused, so the previous topic's boxes are cleared and its scroll offset is

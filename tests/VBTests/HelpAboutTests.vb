@@ -42,6 +42,12 @@ Public Class HelpAboutTests
         TestDevice.CallPrivate(topic, "TBHelp_ButtonClick", topic.TBHelp, New ToolBarButtonClickEventArgs(topic.TBHPreviousTopic))
         Assert.Equal("1. Installed tests", Heading(topic))
         topic.Close()
+
+        ' A chapter without topics closes its topic view.
+        Dim none As New TopicView(1, 9, "All")
+        TestForms.Opened(Of TopicView)(Sub() none.ShowTopic(Nothing))
+        Assert.False(none.Visible)
+        none.Dispose()
     End Sub
 
     <Fact>

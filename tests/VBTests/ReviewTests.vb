@@ -82,6 +82,18 @@ Public Class ReviewTests
     End Sub
 
     <Fact>
+    Public Sub Reviews_ShowADrawingErrorAndClose()
+        AddResult(1, 60, 1, 50)
+        Dim results As ArrayList = dal.GetTestsByUserID("PQ_Trial", 1)
+        TestDevice.Execute("DROP TABLE Config")
+        For Each review As Form In {New CReview(1), New nCatChart("PQ_Trial", results)}
+            Assert.Single(TestDevice.Answering(DialogResult.OK, Sub() review.Show()))
+            Assert.False(review.Visible)
+            review.Dispose()
+        Next
+    End Sub
+
+    <Fact>
     Public Sub CategoryProgress_AveragesEachCategoryOverTheResultsThatHadIt()
         AddResult(1, 60, 1, 80, 2, -1, 3, 40)
         AddResult(2, 80, 1, -1, 2, 100, 3, 60)

@@ -93,6 +93,14 @@ Module TestDevice
         If failure IsNot Nothing Then Throw New Exception(failure.Message, failure)
     End Sub
 
+    ''' <summary>Runs sql on the program's database, e.g. to take away what a screen reads.</summary>
+    Public Sub Execute(ByVal sql As String)
+        Using cn As New System.Data.SqlServerCe.SqlCeConnection("DataSource=" & PilotQuest.Common.SQL_CE_PilotQuestDB & ";")
+            cn.Open()
+            Call New System.Data.SqlServerCe.SqlCeCommand(sql, cn).ExecuteNonQuery()
+        End Using
+    End Sub
+
     Public Function CallPrivate(ByVal target As Object, ByVal method As String, ParamArray args() As Object) As Object
         Return target.GetType().GetMethod(method, BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).Invoke(target, args)
     End Function

@@ -49,6 +49,16 @@ Public Class TestTakingTests
         Assert.Equal({"1:3:100", "2:2:50", "3:3:66"}, saved.Reviews.Cast(Of ObjReview).Select(Function(r) r.CatID & ":" & r.NoQuest & ":" & r.Percentage))
     End Sub
 
+    <Fact>
+    Public Sub Score_ShowsADrawingErrorAndCloses()
+        StartTrial(False, "All")
+        TestDevice.Execute("DROP TABLE Config")
+        Dim score As New TestScore
+        Assert.Single(TestDevice.Answering(DialogResult.OK, Sub() score.Show()))
+        Application.DoEvents()
+        Assert.True(score.IsDisposed)
+    End Sub
+
     ' Lines counted for text at a width of 100 px: by the score's and the review's layout, and
     ' by the text box that draws it.
     <Fact>
