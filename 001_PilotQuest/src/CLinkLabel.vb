@@ -62,10 +62,11 @@ Public Class CLinkLabel
     End Sub
 
     ''' <summary>
-    ''' Moving while pressed keeps the gray highlight, and MouseUp clears it.
+    ''' Moving while pressed keeps the gray highlight, and MouseUp clears it. Moving with no
+    ''' button down leaves the look alone.
     ''' </summary>
     Private Sub CLinkLabel_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MyBase.MouseMove
-        Me.BackColor = Color.LightGray
+        If e.Button <> MouseButtons.None Then Me.BackColor = Color.LightGray
     End Sub
 
     Private Sub CLinkLabel_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MyBase.MouseUp

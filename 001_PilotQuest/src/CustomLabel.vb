@@ -90,9 +90,6 @@ Public Class CustomLabel
             MsgBox(ex.Message)
         Finally
             objBrush.Dispose()
-            ' The label's font is disposed after every draw, including a font passed in by the
-            ' caller. Assign a new Font before drawing again.
-            Font.Dispose()
         End Try
 
     End Sub

@@ -160,7 +160,7 @@ Public Class EndTest
         ElseIf QMarked.Length = 2 Then
             QMarked = "    " + QMarked
         Else
-            QMarked = "  " + QMarked
+            QMarked = "   " + QMarked
         End If
 
         If System.IO.File.Exists(strFname) Then
@@ -172,9 +172,11 @@ Public Class EndTest
                 .Image = imgBack
                 .Size = New System.Drawing.Size(240, 300)
             End With
+        Else
+            PictureBox1.Image = New Bitmap(240, 300)
         End If
 
-        ' Needs the background loaded above, because PictureBox1 is given no other image.
+        ' Draws on the background loaded above, or on a blank one when its file is missing.
         g = Graphics.FromImage(PictureBox1.Image)
 
         ' In VB a Nothing string equals "", so the message line is skipped when the message is

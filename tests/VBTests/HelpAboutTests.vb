@@ -81,6 +81,9 @@ Public Class HelpAboutTests
         Dim link As CLinkLabel = panel.Controls.OfType(Of CLinkLabel).Single()
         Assert.Equal("www.zalraro.example", link.CText)
         Assert.Equal(link.Width, link.Controls(0).Width)
+        ' Only a pressed pointer grays the link.
+        TestDevice.CallPrivate(link, "CLinkLabel_MouseMove", link, New MouseEventArgs(MouseButtons.None, 0, 5, 5, 0))
+        Assert.NotEqual(Color.LightGray, link.BackColor)
         about.Close()
     End Sub
 

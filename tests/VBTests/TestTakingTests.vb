@@ -59,6 +59,21 @@ Public Class TestTakingTests
         Assert.True(score.IsDisposed)
     End Sub
 
+    <Fact>
+    Public Sub EndTest_DrawsItsCountsWithoutTheBackgroundFileAndKeepsTheLabelsFont()
+        StartTrial(False, "All")
+        IO.File.Delete(PilotQuest.Common.strBaseAImgPath & "endtestbk.jpg")
+        Dim screen As New EndTest
+        screen.Show()
+        Assert.NotNull(TestDevice.FieldOf(Of PictureBox)(screen, "_PictureBox1").Image)
+        screen.Close()
+
+        Using picture As New Bitmap(240, 50), g As Graphics = Graphics.FromImage(picture)
+            Dim label As New CustomLabel("Answered: 3", New Font("Tahoma", 8), Color.Black, Point.Empty, g)
+            Assert.Empty(TestDevice.Answering(DialogResult.OK, Sub() label.DrawLabel()))
+        End Using
+    End Sub
+
     ' Lines counted for text at a width of 100 px: by the score's and the review's layout, and
     ' by the text box that draws it.
     <Fact>
