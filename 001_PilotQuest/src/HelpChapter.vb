@@ -39,6 +39,7 @@ Public Class HelpChapter
                                 ByVal bArray() As Byte, _
                                 ByVal oProc As ProcessInfo) _
                                     As Integer
+    Public Declare Function CloseHandle Lib "coredll.Dll" (ByVal hObject As Integer) As Integer
 
 #End Region
 
@@ -439,6 +440,8 @@ Public Class HelpChapter
         ' The link text is passed as the command line for iexplore.exe. In VB, New Byte(128)
         ' creates 129 bytes.
         CreateProcess(File, NamePtr, IntPtr.Zero, IntPtr.Zero, 0, 0, IntPtr.Zero, IntPtr.Zero, New Byte(128) {}, pi)
+        CloseHandle(pi.Process)
+        CloseHandle(pi.Thread)
         objLinkLabel.CText() = NamePtr
 
     End Sub

@@ -44,6 +44,9 @@ Public Class ProgressBar
         staticSize = Int(Me.ClientRectangle.Size.Width * (Me._intPercentage / 100))
         objGraph = New Rectangle(Me.ClientRectangle.X, Me.ClientRectangle.Y, staticSize, 8)
         e.Graphics.FillRectangle(cBackcolor, objGraph)
+        cWhite.Dispose()
+        cBackcolor.Dispose()
+        pBox.Dispose()
 
     End Sub
 

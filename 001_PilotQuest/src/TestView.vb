@@ -1209,6 +1209,8 @@ Public Class TestView
         ' The full image path is passed as the command line of pimg.exe. The result is not
         ' checked.
         CreateProcess(str1, PicturesDir, IntPtr.Zero, IntPtr.Zero, 0, 0, IntPtr.Zero, IntPtr.Zero, New [Byte](128) {}, proc_inf)
+        CloseHandle(proc_inf.Process)
+        CloseHandle(proc_inf.Thread)
 
 
     End Sub
@@ -1284,6 +1286,7 @@ Public Class TestView
     End Class
 
     Public Declare Function CreateProcess Lib "coredll.Dll" (ByVal strImageName As String, ByVal strCmdLine As String, ByVal pProcessAttributes As IntPtr, ByVal pThreadAttributes As IntPtr, ByVal bInheritsHandle As Integer, ByVal dwCreationFlags As Integer, ByVal pEnvironment As IntPtr, ByVal pCurrentDir As IntPtr, ByVal bArray() As [Byte], ByVal oProc As ProcessInfo) As Integer
+    Public Declare Function CloseHandle Lib "coredll.Dll" (ByVal hObject As Integer) As Integer
 
     '*************************************************************
     '* Function:    CreateProcess()

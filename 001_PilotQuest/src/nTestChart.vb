@@ -326,6 +326,7 @@ Public Class nTestChart
             Windows.Forms.Cursor.Show()
             Dim objReview As New CReview(CType(data.Link, Integer))
             objReview.ShowDialog()
+            objReview.Dispose()
         End If
     End Sub
 

@@ -5,7 +5,8 @@
  *   SipShowIM     does nothing: there is no input panel on the desktop;
  *   SipStatus     answers that there is no input panel;
  *   CreateProcess starts the named .exe with mono, its arguments taken from the quoted command
- *                 line, when that file exists, and returns nonzero; else it returns 0.
+ *                 line, when that file exists, and returns nonzero; else it returns 0;
+ *   CloseHandle   has nothing to release, as CreateProcess hands back no handle here.
  * Every request is written on stderr, so a run shows what the program asked the device to do.
  */
 #include <ctype.h>
@@ -82,5 +83,10 @@ int CreateProcess(const char *image, const char *cmdline, void *processAttribute
 		_exit(0);
 	}
 	waitpid(pid, NULL, 0);
+	return 1;
+}
+
+int CloseHandle(int handle)
+{
 	return 1;
 }
