@@ -42,6 +42,12 @@ Public Class HelpAboutTests
         TestDevice.CallPrivate(topic, "TBHelp_ButtonClick", topic.TBHelp, New ToolBarButtonClickEventArgs(topic.TBHPreviousTopic))
         Assert.Equal("1. Installed tests", Heading(topic))
         topic.Close()
+
+        ' A chapter without topics closes its topic view.
+        Dim none As New TopicView(1, 9, "All")
+        TestForms.Opened(Of TopicView)(Sub() none.ShowTopic(Nothing))
+        Assert.False(none.Visible)
+        none.Dispose()
     End Sub
 
     <Fact>
@@ -75,6 +81,9 @@ Public Class HelpAboutTests
         Dim link As CLinkLabel = panel.Controls.OfType(Of CLinkLabel).Single()
         Assert.Equal("www.zalraro.example", link.CText)
         Assert.Equal(link.Width, link.Controls(0).Width)
+        ' Only a pressed pointer grays the link.
+        TestDevice.CallPrivate(link, "CLinkLabel_MouseMove", link, New MouseEventArgs(MouseButtons.None, 0, 5, 5, 0))
+        Assert.NotEqual(Color.LightGray, link.BackColor)
         about.Close()
     End Sub
 
