@@ -557,8 +557,7 @@ Text = "Calculator";
 
 	private void button10_Click(object sender, System.EventArgs e)
 	{
-		// An empty entry, before any digit or after CE, counts as 0.
-		mem.Add(currentEntry.Length > 0 ? Convert.ToDouble(currentEntry.ToString()) : 0);
+		mem.Add(EntryValue());
 		mem.FillCombo(comboBox1);
 	}
     
@@ -708,7 +707,7 @@ Text = "Calculator";
 			// A new operand was typed (the text no longer equals leftValue; an entry emptied by
 			// CE counts as 0), so the pending operator is applied first. Example: 8 * 2 + gives
 			// leftValue 16 and rightValue 0.
-			if (leftValue !=(currentEntry.Length > 0 ? Convert.ToDouble(currentEntry.ToString()) : 0) || leftValue == rightValue)
+			if (leftValue !=EntryValue() || leftValue == rightValue)
 			{
 				leftValue = operation( opValue );
 				rightValue = 0;
@@ -750,7 +749,7 @@ Text = "Calculator";
 	{
 		if (opValue != '-' && opValue != '0')
 		{
-			if (leftValue !=(currentEntry.Length > 0 ? Convert.ToDouble(currentEntry.ToString()) : 0) || leftValue == rightValue)
+			if (leftValue !=EntryValue() || leftValue == rightValue)
 			{
 				leftValue = operation( opValue );
 				rightValue = 0;
@@ -787,7 +786,7 @@ Text = "Calculator";
 	{
 		if (opValue != '*' && opValue != '0')
 		{
-			if (leftValue !=(currentEntry.Length > 0 ? Convert.ToDouble(currentEntry.ToString()) : 0) || leftValue == rightValue)
+			if (leftValue !=EntryValue() || leftValue == rightValue)
 			{
 				leftValue = operation( opValue );
 				rightValue = 0;
@@ -824,7 +823,7 @@ Text = "Calculator";
 	{
 		if (opValue != '/' && opValue != '0')
 		{
-			if (leftValue !=(currentEntry.Length > 0 ? Convert.ToDouble(currentEntry.ToString()) : 0) || leftValue == rightValue)
+			if (leftValue !=EntryValue() || leftValue == rightValue)
 			{
 				leftValue = operation( opValue );
 				rightValue = 0;
@@ -891,6 +890,12 @@ Text = "Calculator";
 		rightValue = 0;
 		car = 1;
         displayBox.Text = "0";
+	}
+
+	// The typed entry as a number; an empty entry, before any digit or after CE, counts as 0.
+	private double EntryValue()
+	{
+		return currentEntry.Length > 0 ? Convert.ToDouble(currentEntry.ToString()) : 0;
 	}
 
 	private double AsRadians(double val)
