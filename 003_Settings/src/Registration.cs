@@ -325,10 +325,10 @@ namespace Settings
 		// Static Constructor
 		static CERegistry()
 		{
-			CERegistry.LocalMachine = new CERegistryKey(unchecked((uint) -2147483646), @"\HKEY_LOCAL_MACHINE", true, true);
-			CERegistry.CurrentUser = new CERegistryKey(unchecked((uint) -2147483647), @"\HKEY_CURRENT_USER", true, true);
-			CERegistry.ClassesRoot = new CERegistryKey(unchecked((uint) -2147483648), @"\HKEY_CLASSES_ROOT", true, true);
-			CERegistry.Users = new CERegistryKey(unchecked((uint) -2147483645), @"\HKEY_USERS", true, true);
+			CERegistry.LocalMachine = new CERegistryKey((uint) RootKeys.LocalMachine, @"\HKEY_LOCAL_MACHINE", true, true);
+			CERegistry.CurrentUser = new CERegistryKey((uint) RootKeys.CurrentUser, @"\HKEY_CURRENT_USER", true, true);
+			CERegistry.ClassesRoot = new CERegistryKey((uint) RootKeys.ClassesRoot, @"\HKEY_CLASSES_ROOT", true, true);
+			CERegistry.Users = new CERegistryKey((uint) RootKeys.Users, @"\HKEY_USERS", true, true);
 		}
 	}
 
