@@ -40,7 +40,7 @@ namespace Settings
 		{
 			try
 			{
-				CERegistryKey rkey = CERegistry.LocalMachine.CreateSubKey(keyName);
+				CERegistry.LocalMachine.CreateSubKey(keyName);
 			}
 
 			catch(Exception e)
@@ -90,7 +90,7 @@ namespace Settings
 		{
 			try
 			{
-				CERegistryKey rkey = CERegistry.CurrentUser.CreateSubKey(keyName);
+				CERegistry.CurrentUser.CreateSubKey(keyName);
 			}
 
 			catch(Exception e)
