@@ -217,7 +217,7 @@ Module Start
             inst.UninstallApp("ZALRARO CORP PilotQuest Test")
             ' The equality check above then treats the package as already applied if GetInstallDir
             ' returns this value.
-            inst.SetAppInslDir("ZALRARO CORP PilotQuest Test", appInstallDir)
+            inst.SetAppInstallDir("ZALRARO CORP PilotQuest Test", appInstallDir)
             Return (True)
         Catch ex As Exception
             MessageBox.Show("Start(SetUpdates): " & ex.Message, Common.AppHeaderName)

@@ -171,7 +171,7 @@ namespace Settings
 			
 		}
 
-		public bool SetAppInslDir(string ApplicationName,string path)
+		public bool SetAppInstallDir(string ApplicationName,string path)
 		{
 			string RegKey = @"SOFTWARE\Apps\" + ApplicationName;
 			CERegistryKey key = CERegistry.LocalMachine.OpenSubKey(RegKey); 
