@@ -9,7 +9,7 @@ Imports System.Data.SqlServerCe
 Public Class AppObjUpdateDAL
        Inherits BaseObjUpdateDAL
 
-#Region " Fucntions "
+#Region " Functions "
 
        ''' <summary>
        ''' This only checks that the file at Common.SQL_CE_PQDB exists. It does not open the

@@ -75,7 +75,7 @@ Public Class BaseObjDAL
 
 #End Region
 
-#Region " Properzies and Structures "
+#Region " Properties and Structures "
 
 #Region " CN "
 
