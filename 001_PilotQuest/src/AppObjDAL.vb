@@ -434,7 +434,6 @@ Partial Public Class AppObjDAL
             dr = cmd.ExecuteReader()
             Return dr
         Catch ex As SqlCeException
-            Dim str As String = ex.Message
             Throw ex
         Catch ex As Exception
             Throw ex
@@ -489,7 +488,6 @@ Partial Public Class AppObjDAL
                 Return ""
             End If
         Catch ex As SqlCeException
-            Dim str As String = ex.Message
             Throw ex
         Catch ex As Exception
             Throw ex
@@ -1073,7 +1071,6 @@ Partial Public Class AppObjDAL
             End If
 
         Catch ex As SqlCeException
-            Dim str As String = ex.Message
             Throw ex
         Catch ex As Exception
             Throw ex

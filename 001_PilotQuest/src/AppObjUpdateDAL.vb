@@ -37,7 +37,6 @@ Public Class AppObjUpdateDAL
                Return myD.ExecuteReader
 
            Catch eSQL As SqlCeException
-               Dim s As String = eSQL.Message
                Throw eSQL
            Catch eX As Exception
                Throw eX

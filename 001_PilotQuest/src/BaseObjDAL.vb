@@ -63,7 +63,6 @@ Public Class BaseObjDAL
             ' Exit Try still runs Finally, so myD is disposed on every path.
             Exit Try
         Catch eSQL As SqlCeException
-            Dim s As String = eSQL.Message
             Throw eSQL
         Catch eX As Exception
             Throw eX

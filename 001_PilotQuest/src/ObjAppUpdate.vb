@@ -46,7 +46,6 @@ Public Class ObjAppUpdate
     ''' </summary>
     Private Function GetTests() As ArrayList
         Dim lstTmp As New ArrayList
-        Dim objIUpdate As New IUpdateDAL
         Dim dr As SqlServerCe.SqlCeDataReader = IUpdateDAL.GetTests()
         If Not dr Is Nothing Then
             While dr.Read

@@ -104,12 +104,9 @@ Public Class ObjHistory
     ''' text after trimming, or Convert.ToInt32 throws. A Nothing reader gives an empty list.
     ''' </summary>
     Public Function GetReviews() As ArrayList
-        Dim objRev As ObjReview
         Dim objList As New ArrayList
         Dim rdr As System.Data.SqlServerCe.SqlCeDataReader
         Dim result As ArrayList
-
-        objRev = New ObjReview
 
         rdr = objDAL.GetReviews(_RID)
         If Not rdr Is Nothing Then

@@ -116,7 +116,6 @@ Public Class Question
         _CFRCode = CFRCode
         _CFRDescription = CFRDescription
         Dim drRS As SqlServerCe.SqlCeDataReader
-        Dim DAL As New IDAL()
         drRS = IDAL.GetAnswers(_QuestID, _TestID)
         ' If no reader comes back, AnswerList and CorrectAnswerIDsList stay Nothing.
         If IsNothing(drRS) = False Then

@@ -376,8 +376,6 @@ Public Class TestUpdate
         Dim Question As Question
         If Not dr Is Nothing Then
             While dr.Read
-                Dim SMKCode As String = dr.Item("SMKCode")
-                Dim CFRCode As String = dr.Item("CFRCode")
                 Question = New Question(dr.Item("QuestID"), _
                                     dr.Item("TestID"), _
                                     dr.Item("CatID"), _
@@ -433,7 +431,6 @@ Public Class TestUpdate
     ''' </summary>
     Public Function IsQuestionAnswersCorrect() As Boolean
         Dim objStatus As QStatus = _QuestStatusList.Item(_counter)
-        Dim iCorrect As Integer = 0
         Dim isCorrect As Boolean = True 'Check whether all correct answers are selected.
         'Check whether all correct answers have been selected.
         If objStatus.SelectedAnswerIDsList.Count = objStatus.CorrectAnswerIDsList.Count Then

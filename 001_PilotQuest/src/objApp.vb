@@ -90,7 +90,6 @@ Public Class ObjApp
     Public Function GetUsers() As ArrayList
         Dim result As SqlCeDataReader
         Dim objList As New ArrayList
-        Dim objIDAL As New IDAL
         result = IDAL.GetUsers
         If Not result Is Nothing Then
             Do While result.Read
@@ -109,7 +108,6 @@ Public Class ObjApp
     Private Function GetTests() As ArrayList
         Dim result As SqlCeDataReader
         Dim objList As New ArrayList
-        Dim objIDAL As New IDAL
         result = IDAL.GetTests
         If Not result Is Nothing Then
             Do While result.Read
