@@ -18,7 +18,6 @@ Partial Public Class AppObjDAL
     ''' is deleted its ID is handed out again.
     ''' </summary>
     Private Function GetNextIDNo(ByVal pat As String, ByVal dr As SqlCeDataReader) As Integer
-        Dim curr_num As Integer
         Dim temp As Integer
         Dim MaxNo As Integer = 0
         While (dr.Read())
@@ -27,8 +26,7 @@ Partial Public Class AppObjDAL
             temp = CInt(dr(0)) : If temp > MaxNo Then MaxNo = temp
         End While
         dr.Close()
-        curr_num = MaxNo + 1
-        Return curr_num
+        Return MaxNo + 1
     End Function
 
     ''' <summary>

@@ -16,10 +16,7 @@ Public Class AppObjUpdateDAL
        ''' database or check its password.
        ''' </summary>
        Public Function CheckDBExistence() As Boolean
-           Dim dbExists As Boolean
-
-           dbExists = System.IO.File.Exists(Common.SQL_CE_PQDB)
-           Return dbExists
+           Return System.IO.File.Exists(Common.SQL_CE_PQDB)
        End Function
 
        Public Function GetTests() As SqlCeDataReader

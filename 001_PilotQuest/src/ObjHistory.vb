@@ -106,7 +106,6 @@ Public Class ObjHistory
     Public Function GetReviews() As ArrayList
         Dim objList As New ArrayList
         Dim rdr As System.Data.SqlServerCe.SqlCeDataReader
-        Dim result As ArrayList
 
         rdr = objDAL.GetReviews(_RID)
         If Not rdr Is Nothing Then
@@ -116,8 +115,7 @@ Public Class ObjHistory
             If Not rdr.IsClosed Then rdr.Close()
         End If
         If Not objList Is Nothing Then
-            result = objList
+            Return objList
         End If
-        Return result
     End Function
 End Class

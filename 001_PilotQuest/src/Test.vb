@@ -244,7 +244,6 @@ Public Class Test
             drRS = IDAL.GetQuestions(_TestID)
         End If
 
-        Dim objTMP As QStatus
         Dim objCst As CustomTestAttributes
         ' If no reader comes back, _QuestStatusList stays Nothing. ProcessOrderList then fails and
         ' shows the error in its message box.
@@ -252,15 +251,13 @@ Public Class Test
             _QuestStatusList = New ArrayList
             Do While drRS.Read
                 If _Base = "" Then
-                    objTMP = New QStatus(drRS("QuestID"), drRS("CatID"))
-                    _QuestStatusList.Add(objTMP)
+                    _QuestStatusList.Add(New QStatus(drRS("QuestID"), drRS("CatID")))
                 Else
                     ' A question is kept only if its CatID matches a "Category" attribute. It is
                     ' added once for each matching attribute.
                     For Each objCst In _CustomTestAttributes
                         If objCst.Type = "Category" And objCst.Code = Trim(drRS("CatID")) Then
-                            objTMP = New QStatus(drRS("QuestID"), drRS("CatID"))
-                            _QuestStatusList.Add(objTMP)
+                            _QuestStatusList.Add(New QStatus(drRS("QuestID"), drRS("CatID")))
                         End If
                     Next
                 End If
@@ -285,7 +282,6 @@ Public Class Test
     Public Function GetCategories(ByVal _strTestID As String) As ArrayList
         Dim _cat As ArrayList
         Dim drRS As SqlServerCe.SqlCeDataReader
-        Dim objTMP As Category
 
         drRS = IDAL.GetCategories(_strTestID)
 
@@ -293,9 +289,7 @@ Public Class Test
             _cat = New ArrayList
             Do While drRS.Read
 
-                objTMP = New Category(drRS("CatID"), drRS("Description"))
-
-                _cat.Add(objTMP)
+                _cat.Add(New Category(drRS("CatID"), drRS("Description")))
             Loop
             If drRS.IsClosed = False Then
                 drRS.Close()
@@ -568,16 +562,13 @@ Public Class Test
     Function GetAttributes(ByVal _strTestID As String) As ArrayList
         Dim _Attributes As ArrayList
         Dim drRS As SqlServerCe.SqlCeDataReader
-        Dim objTMP As CustomTestAttributes
 
         drRS = IDAL.GetAttributes(_strTestID)
 
         If IsNothing(drRS) = False Then
             _Attributes = New ArrayList
             Do While drRS.Read
-                objTMP = New CustomTestAttributes(drRS("Type"), drRS("Code"))
-
-                _Attributes.Add(objTMP)
+                _Attributes.Add(New CustomTestAttributes(drRS("Type"), drRS("Code")))
             Loop
             If drRS.IsClosed = False Then
                 drRS.Close()

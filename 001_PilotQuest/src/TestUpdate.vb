@@ -230,15 +230,13 @@ Public Class TestUpdate
             _QuestStatusList = New ArrayList
             While dr.Read
                 If _Base = "" Then
-                    Dim _e_quest_status As New QStatus(dr.Item("QuestID"), dr.Item("CatID"))
-                    _QuestStatusList.Add(_e_quest_status)
+                    _QuestStatusList.Add(New QStatus(dr.Item("QuestID"), dr.Item("CatID")))
                 Else
                     ' A question is added once for each matching attribute row, so duplicate
                     ' attribute rows add it more than once.
                     For Each objAttribute As CustomTestAttributes In _CustomTestAttributes
                         If objAttribute.Type = "Category" And objAttribute.Code = Trim(dr.Item("CatID")) Then
-                            Dim _e_quest_status As New QStatus(dr.Item("QuestID"), dr.Item("CatID"))
-                            _QuestStatusList.Add(_e_quest_status)
+                            _QuestStatusList.Add(New QStatus(dr.Item("QuestID"), dr.Item("CatID")))
                         End If
                     Next
                 End If
