@@ -13,8 +13,8 @@ Imports Settings
 Module Start
 
     ''' <summary>
-    ''' Opens UpdateTests when an update database was found, otherwise the normal UI. Style 16 shows
-    ''' the error with the critical icon.
+    ''' Opens UpdateTests when an update database was found, otherwise the normal UI. An error is
+    ''' shown with the critical icon.
     ''' </summary>
     Sub Main()
 
@@ -26,13 +26,13 @@ Module Start
             Try
                 Application.Run(New UpdateTests)
             Catch ex As Exception
-                MsgBox(ex.Message, 16)
+                MsgBox(ex.Message, MsgBoxStyle.Critical)
             End Try
         Else
             Try
                 Application.Run(New BaseUIObject)
             Catch ex As Exception
-                MsgBox(ex.Message, 16)
+                MsgBox(ex.Message, MsgBoxStyle.Critical)
             End Try
         End If
 
