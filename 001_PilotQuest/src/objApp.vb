@@ -111,56 +111,56 @@ Public Class ObjApp
         result = IDAL.GetTests
         If Not result Is Nothing Then
             Do While result.Read
-                Dim s1 As String
-                Dim s2 As String
-                Dim s3 As String
-                Dim s4 As String
-                Dim s5 As String
-                Dim b1 As Boolean
-                Dim c1 As String
+                Dim strBase As String
+                Dim strDescription As String
+                Dim strTestID As String
+                Dim strPercentageToPass As String
+                Dim strVersion As String
+                Dim boolDisplayIm As Boolean
+                Dim strTimer As String
 
                 ' NULL columns (DBNull) become "", except DisplayIm, which defaults to True.
                 If IsDBNull(result("TestID")) Then
-                    s3 = ""
+                    strTestID = ""
                 Else
-                    s3 = result("TestID")
+                    strTestID = result("TestID")
                 End If
                 If IsDBNull(result("Description")) Then
-                    s2 = ""
+                    strDescription = ""
                 Else
-                    s2 = CStr(result("Description"))
+                    strDescription = CStr(result("Description"))
                 End If
 
                 If IsDBNull(result("Version")) Then
-                    s5 = ""
+                    strVersion = ""
                 Else
-                    s5 = result("Version")
+                    strVersion = result("Version")
                 End If
                 If IsDBNull(result("Base")) Then
-                    s1 = ""
+                    strBase = ""
                 Else
-                    s1 = result("Base")
+                    strBase = result("Base")
                 End If
                 If IsDBNull(result("DisplayIm")) Then
-                    b1 = True
+                    boolDisplayIm = True
                 Else
-                    b1 = CBool(Trim(result("DisplayIm")))
+                    boolDisplayIm = CBool(Trim(result("DisplayIm")))
                 End If
                 If IsDBNull(result("PercentageToPass")) Then
-                    s4 = ""
+                    strPercentageToPass = ""
                 Else
-                    s4 = result("PercentageToPass")
+                    strPercentageToPass = result("PercentageToPass")
                 End If
                 If IsDBNull(result("Timer")) Then
-                    c1 = ""
+                    strTimer = ""
                 Else
-                    c1 = result("Timer")
+                    strTimer = result("Timer")
                 End If
 
                 ' Argument order is TestID, Description, Version, Base, DisplayIm,
                 ' PercentageToPass, Timer. PercentageToPass must be integer text: " 70 " becomes
                 ' 70, while "" makes CInt throw.
-                objList.Add(New PilotQuest.Test(Trim(s3), Trim(s2), Trim(s5), Trim(s1), b1, CInt(Trim(s4)), Trim(c1)))
+                objList.Add(New PilotQuest.Test(Trim(strTestID), Trim(strDescription), Trim(strVersion), Trim(strBase), boolDisplayIm, CInt(Trim(strPercentageToPass)), Trim(strTimer)))
             Loop
             If Not result.IsClosed Then result.Close()
         Else
