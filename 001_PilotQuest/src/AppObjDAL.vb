@@ -709,18 +709,18 @@ Partial Public Class AppObjDAL
     End Function
 
     ''' <summary>
-    ''' The size round-trips through a String variable. When Config row 0 is missing, font stays
-    ''' Nothing and CInt turns it into 0.
+    ''' The size round-trips through a String variable. When Config row 0 is missing, fontSize
+    ''' stays Nothing and CInt turns it into 0.
     ''' </summary>
     Public Function GetSizeFont() As Integer
-        Dim font As String
+        Dim fontSize As String
         Dim dr As SqlCeDataReader
         Try
             dr = GetConfigByID(0)
             If dr.Read() Then
-                font = Convert.ToInt32(dr(2))
+                fontSize = Convert.ToInt32(dr(2))
             End If
-            Return CInt(font)
+            Return CInt(fontSize)
         Catch ex As Exception
             Throw ex
         Finally
@@ -1014,7 +1014,7 @@ Partial Public Class AppObjDAL
         Dim dr As SqlCeDataReader
         Dim cmd As SqlCeCommand
         Dim strSql As String
-        Dim al As New ObjHistory
+        Dim objHistoryRecord As New ObjHistory
         Dim d As Date
         Dim T As Boolean
 
@@ -1030,9 +1030,9 @@ Partial Public Class AppObjDAL
                 Else
                     T = False
                 End If
-                al = New ObjHistory(Trim(dr(0)), CInt(Trim(dr(1))), CInt(Trim(dr(2))), d, T, CInt(Trim(dr(5))))
+                objHistoryRecord = New ObjHistory(Trim(dr(0)), CInt(Trim(dr(1))), CInt(Trim(dr(2))), d, T, CInt(Trim(dr(5))))
             End If
-            Return al
+            Return objHistoryRecord
         Catch ex As SqlCeException
             MsgBox(ex.Message)
             Throw ex
@@ -1181,7 +1181,7 @@ Partial Public Class AppObjDAL
         Dim dr As SqlCeDataReader
         Dim cmd As SqlCeCommand
         Dim strSql As String
-        Dim al As objHelpChapter
+        Dim objChapter As objHelpChapter
 
         strSql = "SELECT  ChapterID, Title, Description FROM HelpChapters where ChapterID = '" & ID.ToString & "'"
 
@@ -1189,11 +1189,11 @@ Partial Public Class AppObjDAL
         Try
             dr = cmd.ExecuteReader()
             If dr.Read() Then
-                al = New objHelpChapter(Trim(dr(1)), Trim(dr(2)), CInt(Trim(dr(0))))
+                objChapter = New objHelpChapter(Trim(dr(1)), Trim(dr(2)), CInt(Trim(dr(0))))
             Else
-                al = Nothing
+                objChapter = Nothing
             End If
-            Return al
+            Return objChapter
         Catch ex As SqlCeException
             MsgBox(ex.Message)
             Throw ex

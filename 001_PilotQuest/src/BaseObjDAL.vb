@@ -110,12 +110,12 @@ Public Class BaseObjDAL
         Public TestID As String ' the ID of the test
         Public ConnectionT As SqlCeConnection
 
-        Public Sub New(ByVal test As String, ByVal con As String)
+        Public Sub New(ByVal test As String, ByVal strDBPath As String)
             TestID = test
 
             Try
                 Me.ConnectionT = New SqlServerCe.SqlCeConnection( _
-                  "DataSource=" & con & ";" & "Password = {TEST_PASSWORD_PREFIX}" & test & "{TEST_PASSWORD_SUFFIX};")
+                  "DataSource=" & strDBPath & ";" & "Password = {TEST_PASSWORD_PREFIX}" & test & "{TEST_PASSWORD_SUFFIX};")
 
                 ' An open failure only shows a message. The entry is still added, and CNTest
                 ' tries to open it again.

@@ -399,19 +399,19 @@ Public Class Test
                 'is it custom or standard test
                 Dim cst_std As String = drRS("SMKCode")
 
-                Dim SMK As String
+                Dim CFR As String
                 Dim SMKTitle As String
                 Dim CFRTitle As String
                 ' Databases without the chapter columns still load. Those fields are left blank
                 ' and the user is told.
                 Try
 
-                    SMK = drRS("CFRCode")
+                    CFR = drRS("CFRCode")
                     SMKTitle = drRS("SMKDescription")
                     CFRTitle = drRS("CFRDescription")
                 Catch
                     'quick fix to be able to open db which was missing values for the chapter columns
-                    SMK = ""
+                    CFR = ""
                     SMKTitle = ""
                     CFRTitle = ""
                     MessageBox.Show("Database is missing some chapter information. Continue!", "PilotQuest")
@@ -420,7 +420,7 @@ Public Class Test
 
                 ' If building the Question fails, the message is shown and Nothing is returned.
                 Try
-                    objQ = New Question(drRS("QuestID"), drRS("TestID"), drRS("CatID"), drRS("Overview"), drRS("Img"), drRS("mImg"), CInt(drRS("Ord")), drRS("SMKCode"), SMKTitle, SMK, CFRTitle)
+                    objQ = New Question(drRS("QuestID"), drRS("TestID"), drRS("CatID"), drRS("Overview"), drRS("Img"), drRS("mImg"), CInt(drRS("Ord")), drRS("SMKCode"), SMKTitle, CFR, CFRTitle)
                 Catch ex As Exception
                     MessageBox.Show(ex.Message)
                 End Try

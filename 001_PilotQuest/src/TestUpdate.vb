@@ -258,19 +258,19 @@ Public Class TestUpdate
     ''' categories.
     ''' </summary>
     Public Function GetCategories(ByVal _strTestID As String) As ArrayList
-        Dim _listCatStatus As ArrayList
+        Dim _listCat As ArrayList
         Dim dr As SqlServerCe.SqlCeDataReader = IUpdateDAL.GetCategories(_strTestID)
         If Not dr Is Nothing Then
-            _listCatStatus = New ArrayList
+            _listCat = New ArrayList
             While dr.Read
-                _listCatStatus.Add(New Category(dr.Item("CatID"), dr.Item("Description")))
+                _listCat.Add(New Category(dr.Item("CatID"), dr.Item("Description")))
             End While
             If Not dr.IsClosed Then
                 dr.Close()
                 dr.Dispose()
             End If
         End If
-        Return _listCatStatus
+        Return _listCat
     End Function
 
 #End Region
