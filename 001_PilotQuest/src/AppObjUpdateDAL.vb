@@ -26,12 +26,12 @@ Public Class AppObjUpdateDAL
            SQL = "SELECT TestID, Description, Version, Base , DisplayIM, PercentageToPass, Timer FROM MasterTests ORDER BY ID"
 
            ' Create a command object
-           Dim myD As New SqlCeCommand
+           Dim cmd As New SqlCeCommand
 
            Try
-               myD = New SqlCeCommand(SQL, CN)
+               cmd = New SqlCeCommand(SQL, CN)
 
-               Return myD.ExecuteReader
+               Return cmd.ExecuteReader
 
            Catch eSQL As SqlCeException
                Throw eSQL
@@ -39,7 +39,7 @@ Public Class AppObjUpdateDAL
                Throw eX
            Finally
                ' Release resources
-               myD.Dispose()
+               cmd.Dispose()
            End Try
        End Function
 
@@ -50,12 +50,12 @@ Public Class AppObjUpdateDAL
            SQL = "SELECT Type, Code FROM CustomTestAttributes Where TestID=? ORDER BY Type"
 
            ' Create a command object
-           Dim myD As New SqlCeCommand(SQL, CN)
+           Dim cmd As New SqlCeCommand(SQL, CN)
            ' A Nothing TestID is sent as an empty string, so the parameter always carries a
            ' value.
-           myD.Parameters.Add(New SqlCeParameter("TestID", If(TestID, "")))
+           cmd.Parameters.Add(New SqlCeParameter("TestID", If(TestID, "")))
            Try
-               Return myD.ExecuteReader
+               Return cmd.ExecuteReader
 
            Catch eSQL As SqlCeException
                Throw eSQL
@@ -63,7 +63,7 @@ Public Class AppObjUpdateDAL
            Catch eX As Exception
                Throw eX
            Finally
-               myD.Dispose()
+               cmd.Dispose()
            End Try
 
        End Function
@@ -73,10 +73,10 @@ Public Class AppObjUpdateDAL
            SQL = "SELECT CatID, Description FROM Categories Where TestID=? ORDER BY ID"
 
            ' Create a command object
-           Dim myD As New SqlCeCommand(SQL, CN)
-           myD.Parameters.Add(New SqlCeParameter("TestID", If(TestID, "")))
+           Dim cmd As New SqlCeCommand(SQL, CN)
+           cmd.Parameters.Add(New SqlCeParameter("TestID", If(TestID, "")))
            Try
-               Return myD.ExecuteReader
+               Return cmd.ExecuteReader
 
            Catch eSQL As SqlCeException
                Throw eSQL
@@ -84,7 +84,7 @@ Public Class AppObjUpdateDAL
            Catch eX As Exception
                Throw eX
            Finally
-               myD.Dispose()
+               cmd.Dispose()
            End Try
        End Function
 
@@ -96,17 +96,17 @@ Public Class AppObjUpdateDAL
            SQL = "SELECT SMKCode,QuestID, TestID, CatID, Overview, Img, mImg, Ord FROM Questions Where TestID=? ORDER BY Ord"
 
            ' Create a command object
-           Dim myD As New SqlCeCommand(SQL, CN)
-           myD.Parameters.Add(New SqlCeParameter("TestID", If(TestID, "")))
+           Dim cmd As New SqlCeCommand(SQL, CN)
+           cmd.Parameters.Add(New SqlCeParameter("TestID", If(TestID, "")))
            Try
-               Return myD.ExecuteReader
+               Return cmd.ExecuteReader
            Catch eSQL As System.Data.SqlServerCe.SqlCeException
                Throw eSQL
            Catch eX As Exception
                Throw eX
            Finally
                ' Release resources
-               myD.Dispose()
+               cmd.Dispose()
            End Try
        End Function
 
@@ -124,20 +124,20 @@ Public Class AppObjUpdateDAL
                    "LEFT OUTER JOIN CFRCodes as c ON RTrim(b.CFRCode)=RTrim(c.CFRCode) " & _
                    "Where TestID=? AND QuestID=? ORDER BY Ord"
            ' Create a command object
-           Dim myD As New SqlCeCommand(SQL, CN)
-           myD.Parameters.Add(New SqlCeParameter("TestID", If(TestID, "")))
+           Dim cmd As New SqlCeCommand(SQL, CN)
+           cmd.Parameters.Add(New SqlCeParameter("TestID", If(TestID, "")))
            ' The Integer is bound as text, for example 42 becomes "42". Add order must follow the
            ' order of the ? markers: TestID first, then QuestID.
-           myD.Parameters.Add(New SqlCeParameter("QuestID", CStr(QuestID)))
+           cmd.Parameters.Add(New SqlCeParameter("QuestID", CStr(QuestID)))
            Try
-               Return myD.ExecuteReader
+               Return cmd.ExecuteReader
            Catch eSQL As SqlCeException
                Throw eSQL
            Catch eX As Exception
                Throw eX
            Finally
                ' Release resources
-               myD.Dispose()
+               cmd.Dispose()
            End Try
        End Function
 
@@ -149,18 +149,18 @@ Public Class AppObjUpdateDAL
                    "ORDER BY Ord"
 
            ' Create a command object
-           Dim myD As New SqlCeCommand(SQL, CN)
-           myD.Parameters.Add(New SqlCeParameter("TestID", If(TestID, "")))
+           Dim cmd As New SqlCeCommand(SQL, CN)
+           cmd.Parameters.Add(New SqlCeParameter("TestID", If(TestID, "")))
            ' CatID is bound as text, after TestID, matching the order of the ? markers.
-           myD.Parameters.Add(New SqlCeParameter("CatID", CStr(CatID)))
+           cmd.Parameters.Add(New SqlCeParameter("CatID", CStr(CatID)))
            Try
-               Return myD.ExecuteReader
+               Return cmd.ExecuteReader
            Catch eSQL As SqlCeException
                Throw eSQL
            Catch eX As Exception
                Throw eX
            Finally
-               myD.Dispose()
+               cmd.Dispose()
            End Try
        End Function
 
@@ -172,17 +172,17 @@ Public Class AppObjUpdateDAL
            SQL = "SELECT AnsID, QuestID, AText, Valid, Img, mImg, Ord FROM Answers " & "Where QuestID=? ORDER BY Ord"
 
            ' Create a command object
-           Dim myD As New SqlCeCommand(SQL, CN)
-           myD.Parameters.Add(New SqlCeParameter("QuestID", If(QuestID, "")))
+           Dim cmd As New SqlCeCommand(SQL, CN)
+           cmd.Parameters.Add(New SqlCeParameter("QuestID", If(QuestID, "")))
            Try
-               Return myD.ExecuteReader
+               Return cmd.ExecuteReader
            Catch eSQL As SqlCeException
                Throw eSQL
            Catch eX As Exception
                Throw eX
            Finally
                ' Release resources
-               myD.Dispose()
+               cmd.Dispose()
            End Try
        End Function
 

@@ -31,10 +31,10 @@ Public Class BaseObjDAL
               "Timer FROM MasterTests ORDER BY ID"
 
         ' Create a command object
-        Dim myD As New SqlCeCommand
+        Dim cmd As New SqlCeCommand
         Try
-            myD = New SqlCeCommand(SQL, CN)
-            Dim dr As SqlCeDataReader = myD.ExecuteReader
+            cmd = New SqlCeCommand(SQL, CN)
+            Dim dr As SqlCeDataReader = cmd.ExecuteReader
             If Not (dr Is Nothing) Then
                 ' Only tests with an empty Base get their own database and entry. The path is
                 ' SQL_CE_TestsRoot plus the trimmed TestID plus ".sdf", so TestID "PPL" gives
@@ -60,7 +60,7 @@ Public Class BaseObjDAL
             Else
                 Throw New System.Exception("BaseGetTests : Cannot create SqlServerCe.SqlCeDataReader")
             End If
-            ' Exit Try still runs Finally, so myD is disposed on every path.
+            ' Exit Try still runs Finally, so cmd is disposed on every path.
             Exit Try
         Catch eSQL As SqlCeException
             Throw eSQL
@@ -68,7 +68,7 @@ Public Class BaseObjDAL
             Throw eX
         Finally
             ' Release resources
-            myD.Dispose()
+            cmd.Dispose()
         End Try
     End Sub
 
