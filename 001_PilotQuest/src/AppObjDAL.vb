@@ -18,12 +18,12 @@ Partial Public Class AppObjDAL
     ''' is deleted its ID is handed out again.
     ''' </summary>
     Private Function GetNextIDNo(ByVal pat As String, ByVal dr As SqlCeDataReader) As Integer
-        Dim temp As Integer
+        Dim intID As Integer
         Dim MaxNo As Integer = 0
         While (dr.Read())
             ' CInt throws on a non-numeric or null first column, so the query must select an ID
             ' column that is never null.
-            temp = CInt(dr(0)) : If temp > MaxNo Then MaxNo = temp
+            intID = CInt(dr(0)) : If intID > MaxNo Then MaxNo = intID
         End While
         dr.Close()
         Return MaxNo + 1

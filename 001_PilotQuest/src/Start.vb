@@ -49,7 +49,7 @@ Module Start
         Common.SQL_CE_PilotQuestDB = CurrentDir & "\Data\PilotQuest.sdf"
         Common.SQL_CE_TestsRoot = CurrentDir & "\Data\"
 
-        Dim strValue1 As String
+        Dim strUpdateFile As String
         Try
             ' Runs before the Updates folder is scanned, because it may create, fill or replace
             ' that folder.
@@ -64,9 +64,9 @@ Module Start
         If Directory.Exists(strUDocumentsDir) Then
             Dim Sources As String() = Directory.GetFiles(strUDocumentsDir, "*.sdf")
             If Not Sources Is Nothing AndAlso Sources.Length > 0 Then
-                strValue1 = Sources(0)
+                strUpdateFile = Sources(0)
                 ' File name without its ".sdf" extension. Example: "\A\Q2.sdf" gives "Q2".
-                Common.UTest = Path.GetFileNameWithoutExtension(strValue1)
+                Common.UTest = Path.GetFileNameWithoutExtension(strUpdateFile)
                 'Test if Data is updated with a new database
                 If File.Exists(strUDocumentsDir & "\" & Common.UTest & ".sdf") Then
                     Common.SQL_CE_PQDB = CurrentDir & "\Updates\" & Common.UTest & ".sdf"
@@ -163,9 +163,9 @@ Module Start
                     End If
                 End If
                 'Start copy the TImg directory
-                Dim str1 As String() = appInstallDirUpdate.Split("\")
-                Dim str2 As String() = appInstallDir.Split("\")
-                If str1(1) <> str2(1) Then
+                Dim UpdatesAppInsl As String() = appInstallDirUpdate.Split("\")
+                Dim strAppInsl As String() = appInstallDir.Split("\")
+                If UpdatesAppInsl(1) <> strAppInsl(1) Then
                     'that means the default path for the two versions is different
                     If Directory.Exists(appInstallDirUpdate & "\TImg\PQ_Trial") Then
                         Dim Sources As String() = Directory.GetFiles(appInstallDirUpdate & "\TImg\PQ_Trial")

@@ -306,7 +306,7 @@ Public Class Test
     ''' </summary>
     Private Sub ProcessOrderList()
         Try
-            Dim tmp As Integer
+            Dim intRandomIndex As Integer
             Dim counter As Integer
             If Trim(_NumberOfQuestions) = "All" Then
                 counter = _QuestStatusList.Count
@@ -327,9 +327,9 @@ Public Class Test
                     Randomize()
                     ' Picks an index from 0 to Count-1, then removes that item, so no question is
                     ' picked twice. The source list shrinks by one on each pass.
-                    tmp = Int(_QuestStatusList.Count * Rnd() + 0)
-                    lstTmp.Insert(i, _QuestStatusList(tmp))
-                    _QuestStatusList.RemoveAt(tmp)
+                    intRandomIndex = Int(_QuestStatusList.Count * Rnd() + 0)
+                    lstTmp.Insert(i, _QuestStatusList(intRandomIndex))
+                    _QuestStatusList.RemoveAt(intRandomIndex)
 
                 Else
                     lstTmp.Insert(i, _QuestStatusList(i))
