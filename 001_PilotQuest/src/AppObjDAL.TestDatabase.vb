@@ -50,15 +50,13 @@ Partial Public Class AppObjDAL
     ''' </summary>
     Public Function GetCategories(ByVal TestID As String) As SqlCeDataReader
         Dim strSql As String
-        Dim dr As SqlCeDataReader
         Dim cmd As SqlCeCommand
 
         strSql = "SELECT CatID, Description FROM Categories Where TestID= @TestID ORDER BY ID"
         cmd = New SqlCeCommand(strSql, Me(TestID))
         AddTextParameter(cmd, "@TestID", TestID)
         Try
-            dr = cmd.ExecuteReader()
-            Return dr
+            Return cmd.ExecuteReader()
         Catch ex As SqlCeException
             If Trim(ex.Message) <> "" Then Throw ex
         Catch ex As Exception
@@ -73,15 +71,13 @@ Partial Public Class AppObjDAL
     ''' </summary>
     Public Function GetQuestions(ByVal TestID As String) As SqlCeDataReader
         Dim strSql As String
-        Dim dr As SqlCeDataReader
         Dim cmd As SqlCeCommand
 
         strSql = "SELECT QuestID, TestID, CatID, Overview, Img, mImg, Ord FROM Questions Where TestID= @TestID ORDER BY Ord"
         cmd = New SqlCeCommand(strSql, Me(TestID))
         AddTextParameter(cmd, "@TestID", TestID)
         Try
-            dr = cmd.ExecuteReader()
-            Return dr
+            Return cmd.ExecuteReader()
         Catch ex As SqlCeException
             If Trim(ex.Message) <> "" Then Throw ex
         Catch ex As Exception
@@ -98,7 +94,6 @@ Partial Public Class AppObjDAL
     ''' </summary>
     Public Function GetQuestionByID(ByVal TestID As String, ByVal QuestID As Integer) As SqlCeDataReader
         Dim strSql As String
-        Dim dr As SqlCeDataReader
         Dim cmd As SqlCeCommand
 
         strSql = "SELECT a.QuestID, a.TestID, a.CatID, a.Overview, " & _
@@ -108,8 +103,7 @@ Partial Public Class AppObjDAL
         cmd = New SqlCeCommand(strSql, Me(TestID))
         AddTextParameter(cmd, "@TestID", TestID)
         Try
-            dr = cmd.ExecuteReader()
-            Return dr
+            Return cmd.ExecuteReader()
         Catch ex As SqlCeException
             If Trim(ex.Message) <> "" Then Throw ex
         Catch ex As Exception
@@ -124,7 +118,6 @@ Partial Public Class AppObjDAL
     ''' </summary>
     Public Function GetQuestionsByCat(ByVal TestID As String, ByVal CatID As Integer) As SqlCeDataReader
         Dim strSql As String
-        Dim dr As SqlCeDataReader
         Dim cmd As SqlCeCommand
 
         strSql = "SELECT QuestID, TestID, CatID, Overview, " & _
@@ -133,8 +126,7 @@ Partial Public Class AppObjDAL
         cmd = New SqlCeCommand(strSql, Me(TestID))
         AddTextParameter(cmd, "@TestID", TestID)
         Try
-            dr = cmd.ExecuteReader()
-            Return dr
+            Return cmd.ExecuteReader()
         Catch ex As SqlCeException
             If Trim(ex.Message) <> "" Then Throw ex
         Catch ex As Exception
@@ -149,7 +141,6 @@ Partial Public Class AppObjDAL
     ''' </summary>
     Public Function GetAnswers(ByVal QuestID As String, ByVal TestID As String) As SqlCeDataReader
         Dim strSql As String
-        Dim dr As SqlCeDataReader
         Dim cmd As SqlCeCommand
 
         strSql = "SELECT AnsID, QuestID, AText, Valid, " & _
@@ -158,8 +149,7 @@ Partial Public Class AppObjDAL
         cmd = New SqlCeCommand(strSql, Me(TestID))
         AddTextParameter(cmd, "@QuestID", QuestID)
         Try
-            dr = cmd.ExecuteReader()
-            Return dr
+            Return cmd.ExecuteReader()
         Catch ex As SqlCeException
             If Trim(ex.Message) <> "" Then Throw ex
         Catch ex As Exception

@@ -49,12 +49,10 @@ Partial Public Class AppObjDAL
     Public Function GetUsers() As SqlCeDataReader
         Dim strSql As String
         Dim cmd As SqlCeCommand
-        Dim dr As SqlCeDataReader
         strSql = "SELECT UserID, UserName, CallSign FROM Users ORDER BY UserID"
         cmd = New SqlCeCommand(strSql, CN)
         Try
-            dr = cmd.ExecuteReader()
-            Return dr
+            Return cmd.ExecuteReader()
         Catch ex As SqlCeException
             MsgBox(ex.Message)
             Throw ex
@@ -425,12 +423,10 @@ Partial Public Class AppObjDAL
     Public Function GetTests() As SqlCeDataReader
         Dim strSql As String
         Dim cmd As New SqlCeCommand
-        Dim dr As SqlCeDataReader
         strSql = "SELECT TestID, Description, Version, Base , DisplayIM, PercentageToPass, Timer FROM MasterTests ORDER BY TestID"
         Try
             cmd = New SqlCeCommand(strSql, CN)
-            dr = cmd.ExecuteReader()
-            Return dr
+            Return cmd.ExecuteReader()
         Catch ex As SqlCeException
             Throw ex
         Catch ex As Exception
@@ -446,13 +442,11 @@ Partial Public Class AppObjDAL
     Public Function GetAttributes(ByVal TestID As String) As SqlCeDataReader
         Dim strSql As String
         Dim cmd As SqlCeCommand
-        Dim dr As SqlCeDataReader
         strSql = "SELECT Type, Code FROM CustomTestAttributes Where TestID= @TestID ORDER BY Type"
         cmd = New SqlCeCommand(strSql, CN)
         AddTextParameter(cmd, "@TestID", TestID)
         Try
-            dr = cmd.ExecuteReader()
-            Return dr
+            Return cmd.ExecuteReader()
         Catch ex As SqlCeException
             If Trim(ex.Message) <> "" Then Throw ex
         Catch ex As Exception
@@ -673,12 +667,10 @@ Partial Public Class AppObjDAL
     Public Function GetConfigByID(ByVal ConfigID As Integer) As SqlCeDataReader
         Dim strSql As String
         Dim cmd As SqlCeCommand
-        Dim dr As SqlCeDataReader
         strSql = "SELECT ConfigID, CFont, CFontSize FROM Config Where ConfigID='" & ConfigID.ToString & "' "
         cmd = New SqlCeCommand(strSql, CN)
         Try
-            dr = cmd.ExecuteReader()
-            Return dr
+            Return cmd.ExecuteReader()
         Catch ex As SqlCeException
             If Trim(ex.Message) <> "" Then Throw ex
         Catch ex As Exception
@@ -739,12 +731,10 @@ Partial Public Class AppObjDAL
     Public Function GetReviews(ByVal RID As Integer) As SqlCeDataReader
         Dim strSql As String
         Dim cmd As SqlCeCommand
-        Dim dr As SqlCeDataReader
         strSql = "SELECT CatID, NoQuest, Percentage FROM  TestReviews where RID = '" & RID.ToString & "'"
         cmd = New SqlCeCommand(strSql, CN)
         Try
-            dr = cmd.ExecuteReader()
-            Return dr
+            Return cmd.ExecuteReader()
         Catch ex As SqlCeException
             If Trim(ex.Message) <> "" Then Throw ex
         Catch ex As Exception
