@@ -60,7 +60,7 @@ Module Start
 
         Dim strUDocumentsDir As String = Common.BaseDir & "\Updates"
 
-        'infomation about the Database, its name - for updating the database
+        'information about the Database, its name - for updating the database
         If Directory.Exists(strUDocumentsDir) Then
             Dim Sources As String() = Directory.GetFiles(strUDocumentsDir, "*.sdf")
             If Not Sources Is Nothing AndAlso Sources.Length > 0 Then
@@ -89,7 +89,7 @@ Module Start
         Try
             Dim appInstallDir As String = inst.GetInstallDir("ZALRARO CORP PilotQuest")
             Dim appInstallDirUpdate As String = inst.GetInstallDir("ZALRARO CORP PilotQuest Test")
-            'if the product had been uninstallied then there is nothing to update to
+            'if the product had been uninstalled then there is nothing to update to
             If appInstallDir = "" Or appInstallDirUpdate = "" Then
                 Return (False)
             End If

@@ -189,7 +189,7 @@ Public Class TestUpdate
         ' TestID "0" skips loading, so CategoryList stays Nothing. A derived test (Base set) shows
         ' the base test's categories but its own attributes. Otherwise attributes stay Nothing.
         If Trim(_TestID) <> "0" Then
-            'Load categories and Attributes if withb parent else load the categories of parent
+            'Load categories and Attributes if with parent else load the categories of parent
             If _Base <> "" Then
                 _CategoryList = GetCategories(_Base)
                 _CustomTestAttributes = GetAttributes(_TestID)
@@ -297,7 +297,7 @@ Public Class TestUpdate
                 _NumberOfQuestions = QuestCount
             End If
 
-            'Processing randomizationts
+            'Processing randomization
             Dim oRefNum As Integer
             Dim tmpQuestStatusList As ArrayList = New ArrayList()
             For i As Integer = 0 To QuestCount - 1
