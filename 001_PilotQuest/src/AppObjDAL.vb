@@ -832,7 +832,7 @@ Partial Public Class AppObjDAL
         Dim strSql As String
         Dim al As New ArrayList
         Dim d As Date
-        Dim T As Boolean
+        Dim boolCompleted As Boolean
 
         strSql = "SELECT TestID, UserID, RID, TestDate, Completed, Percentage FROM  History where UserID = '" & UserID.ToString & "' order by TestID"
 
@@ -845,11 +845,11 @@ Partial Public Class AppObjDAL
                 ' Completed counts as True only when its trimmed text is exactly "True". Any other
                 ' value gives False.
                 If Trim(dr(4)) = "True" Then
-                    T = True
+                    boolCompleted = True
                 Else
-                    T = False
+                    boolCompleted = False
                 End If
-                al.Add(New ObjHistory(Trim(dr(0)), CInt(Trim(dr(1))), CInt(Trim(dr(2))), d, T, CInt(Trim(dr(5)))))
+                al.Add(New ObjHistory(Trim(dr(0)), CInt(Trim(dr(1))), CInt(Trim(dr(2))), d, boolCompleted, CInt(Trim(dr(5)))))
             End While
             Return al
         Catch ex As SqlCeException
@@ -872,7 +872,7 @@ Partial Public Class AppObjDAL
         Dim strSql As String
         Dim al As New ArrayList
         Dim d As Date
-        Dim T As Boolean
+        Dim boolCompleted As Boolean
 
         strSql = "SELECT TestID, UserID, RID, TestDate, Completed, Percentage FROM  History where UserID = '" & UserID.ToString & "' and TestID = @TestID order by TestDate DESC"
 
@@ -883,11 +883,11 @@ Partial Public Class AppObjDAL
             While dr.Read()
                 d = Date.Parse(Trim(dr(3)))
                 If Trim(dr(4)) = "True" Then
-                    T = True
+                    boolCompleted = True
                 Else
-                    T = False
+                    boolCompleted = False
                 End If
-                al.Add(New ObjHistory(Trim(dr(0)), CInt(Trim(dr(1))), CInt(Trim(dr(2))), d, T, CInt(Trim(dr(5)))))
+                al.Add(New ObjHistory(Trim(dr(0)), CInt(Trim(dr(1))), CInt(Trim(dr(2))), d, boolCompleted, CInt(Trim(dr(5)))))
             End While
             Return al
         Catch ex As SqlCeException
@@ -1006,7 +1006,7 @@ Partial Public Class AppObjDAL
         Dim strSql As String
         Dim objHistoryRecord As New ObjHistory
         Dim d As Date
-        Dim T As Boolean
+        Dim boolCompleted As Boolean
 
         strSql = "SELECT TestID, UserID, RID, TestDate, Completed, Percentage FROM  History where RID = '" & RID.ToString & "' "
 
@@ -1016,11 +1016,11 @@ Partial Public Class AppObjDAL
             If dr.Read() Then
                 d = Date.Parse(Trim(dr(3)))
                 If Trim(dr(4)) = "True" Then
-                    T = True
+                    boolCompleted = True
                 Else
-                    T = False
+                    boolCompleted = False
                 End If
-                objHistoryRecord = New ObjHistory(Trim(dr(0)), CInt(Trim(dr(1))), CInt(Trim(dr(2))), d, T, CInt(Trim(dr(5))))
+                objHistoryRecord = New ObjHistory(Trim(dr(0)), CInt(Trim(dr(1))), CInt(Trim(dr(2))), d, boolCompleted, CInt(Trim(dr(5))))
             End If
             Return objHistoryRecord
         Catch ex As SqlCeException

@@ -298,15 +298,15 @@ Public Class TestUpdate
             End If
 
             'Processing randomization
-            Dim oRefNum As Integer
+            Dim intRandomIndex As Integer
             Dim tmpQuestStatusList As ArrayList = New ArrayList()
             For i As Integer = 0 To QuestCount - 1
                 If _Randomized Then
                     Randomize()
-                    oRefNum = Int(_QuestStatusList.Count * Rnd() + 0)
-                    tmpQuestStatusList.Insert(i, _QuestStatusList.Item(oRefNum))
+                    intRandomIndex = Int(_QuestStatusList.Count * Rnd() + 0)
+                    tmpQuestStatusList.Insert(i, _QuestStatusList.Item(intRandomIndex))
                     ' Removing the picked item keeps a question from being drawn twice.
-                    _QuestStatusList.RemoveAt(oRefNum)
+                    _QuestStatusList.RemoveAt(intRandomIndex)
                 Else
                     ' Unshuffled order keeps the first QuestCount questions in read order.
                     tmpQuestStatusList.Insert(i, _QuestStatusList.Item(i))
