@@ -18,17 +18,15 @@ Partial Public Class AppObjDAL
     ''' is deleted its ID is handed out again.
     ''' </summary>
     Private Function GetNextIDNo(ByVal pat As String, ByVal dr As SqlCeDataReader) As Integer
-        Dim curr_num As Integer
-        Dim temp As Integer
+        Dim intID As Integer
         Dim MaxNo As Integer = 0
         While (dr.Read())
             ' CInt throws on a non-numeric or null first column, so the query must select an ID
             ' column that is never null.
-            temp = CInt(dr(0)) : If temp > MaxNo Then MaxNo = temp
+            intID = CInt(dr(0)) : If intID > MaxNo Then MaxNo = intID
         End While
         dr.Close()
-        curr_num = MaxNo + 1
-        Return curr_num
+        Return MaxNo + 1
     End Function
 
     ''' <summary>
@@ -51,12 +49,10 @@ Partial Public Class AppObjDAL
     Public Function GetUsers() As SqlCeDataReader
         Dim strSql As String
         Dim cmd As SqlCeCommand
-        Dim dr As SqlCeDataReader
         strSql = "SELECT UserID, UserName, CallSign FROM Users ORDER BY UserID"
         cmd = New SqlCeCommand(strSql, CN)
         Try
-            dr = cmd.ExecuteReader()
-            Return dr
+            Return cmd.ExecuteReader()
         Catch ex As SqlCeException
             MsgBox(ex.Message)
             Throw ex
@@ -427,14 +423,11 @@ Partial Public Class AppObjDAL
     Public Function GetTests() As SqlCeDataReader
         Dim strSql As String
         Dim cmd As New SqlCeCommand
-        Dim dr As SqlCeDataReader
         strSql = "SELECT TestID, Description, Version, Base , DisplayIM, PercentageToPass, Timer FROM MasterTests ORDER BY TestID"
         Try
             cmd = New SqlCeCommand(strSql, CN)
-            dr = cmd.ExecuteReader()
-            Return dr
+            Return cmd.ExecuteReader()
         Catch ex As SqlCeException
-            Dim str As String = ex.Message
             Throw ex
         Catch ex As Exception
             Throw ex
@@ -449,13 +442,11 @@ Partial Public Class AppObjDAL
     Public Function GetAttributes(ByVal TestID As String) As SqlCeDataReader
         Dim strSql As String
         Dim cmd As SqlCeCommand
-        Dim dr As SqlCeDataReader
         strSql = "SELECT Type, Code FROM CustomTestAttributes Where TestID= @TestID ORDER BY Type"
         cmd = New SqlCeCommand(strSql, CN)
         AddTextParameter(cmd, "@TestID", TestID)
         Try
-            dr = cmd.ExecuteReader()
-            Return dr
+            Return cmd.ExecuteReader()
         Catch ex As SqlCeException
             If Trim(ex.Message) <> "" Then Throw ex
         Catch ex As Exception
@@ -489,7 +480,6 @@ Partial Public Class AppObjDAL
                 Return ""
             End If
         Catch ex As SqlCeException
-            Dim str As String = ex.Message
             Throw ex
         Catch ex As Exception
             Throw ex
@@ -677,12 +667,10 @@ Partial Public Class AppObjDAL
     Public Function GetConfigByID(ByVal ConfigID As Integer) As SqlCeDataReader
         Dim strSql As String
         Dim cmd As SqlCeCommand
-        Dim dr As SqlCeDataReader
         strSql = "SELECT ConfigID, CFont, CFontSize FROM Config Where ConfigID='" & ConfigID.ToString & "' "
         cmd = New SqlCeCommand(strSql, CN)
         Try
-            dr = cmd.ExecuteReader()
-            Return dr
+            Return cmd.ExecuteReader()
         Catch ex As SqlCeException
             If Trim(ex.Message) <> "" Then Throw ex
         Catch ex As Exception
@@ -713,18 +701,18 @@ Partial Public Class AppObjDAL
     End Function
 
     ''' <summary>
-    ''' The size round-trips through a String variable. When Config row 0 is missing, font stays
-    ''' Nothing and CInt turns it into 0.
+    ''' The size round-trips through a String variable. When Config row 0 is missing, fontSize
+    ''' stays Nothing and CInt turns it into 0.
     ''' </summary>
     Public Function GetSizeFont() As Integer
-        Dim font As String
+        Dim fontSize As String
         Dim dr As SqlCeDataReader
         Try
             dr = GetConfigByID(0)
             If dr.Read() Then
-                font = Convert.ToInt32(dr(2))
+                fontSize = Convert.ToInt32(dr(2))
             End If
-            Return CInt(font)
+            Return CInt(fontSize)
         Catch ex As Exception
             Throw ex
         Finally
@@ -743,12 +731,10 @@ Partial Public Class AppObjDAL
     Public Function GetReviews(ByVal RID As Integer) As SqlCeDataReader
         Dim strSql As String
         Dim cmd As SqlCeCommand
-        Dim dr As SqlCeDataReader
         strSql = "SELECT CatID, NoQuest, Percentage FROM  TestReviews where RID = '" & RID.ToString & "'"
         cmd = New SqlCeCommand(strSql, CN)
         Try
-            dr = cmd.ExecuteReader()
-            Return dr
+            Return cmd.ExecuteReader()
         Catch ex As SqlCeException
             If Trim(ex.Message) <> "" Then Throw ex
         Catch ex As Exception
@@ -846,7 +832,7 @@ Partial Public Class AppObjDAL
         Dim strSql As String
         Dim al As New ArrayList
         Dim d As Date
-        Dim T As Boolean
+        Dim boolCompleted As Boolean
 
         strSql = "SELECT TestID, UserID, RID, TestDate, Completed, Percentage FROM  History where UserID = '" & UserID.ToString & "' order by TestID"
 
@@ -859,11 +845,11 @@ Partial Public Class AppObjDAL
                 ' Completed counts as True only when its trimmed text is exactly "True". Any other
                 ' value gives False.
                 If Trim(dr(4)) = "True" Then
-                    T = True
+                    boolCompleted = True
                 Else
-                    T = False
+                    boolCompleted = False
                 End If
-                al.Add(New ObjHistory(Trim(dr(0)), CInt(Trim(dr(1))), CInt(Trim(dr(2))), d, T, CInt(Trim(dr(5)))))
+                al.Add(New ObjHistory(Trim(dr(0)), CInt(Trim(dr(1))), CInt(Trim(dr(2))), d, boolCompleted, CInt(Trim(dr(5)))))
             End While
             Return al
         Catch ex As SqlCeException
@@ -886,7 +872,7 @@ Partial Public Class AppObjDAL
         Dim strSql As String
         Dim al As New ArrayList
         Dim d As Date
-        Dim T As Boolean
+        Dim boolCompleted As Boolean
 
         strSql = "SELECT TestID, UserID, RID, TestDate, Completed, Percentage FROM  History where UserID = '" & UserID.ToString & "' and TestID = @TestID order by TestDate DESC"
 
@@ -897,11 +883,11 @@ Partial Public Class AppObjDAL
             While dr.Read()
                 d = Date.Parse(Trim(dr(3)))
                 If Trim(dr(4)) = "True" Then
-                    T = True
+                    boolCompleted = True
                 Else
-                    T = False
+                    boolCompleted = False
                 End If
-                al.Add(New ObjHistory(Trim(dr(0)), CInt(Trim(dr(1))), CInt(Trim(dr(2))), d, T, CInt(Trim(dr(5)))))
+                al.Add(New ObjHistory(Trim(dr(0)), CInt(Trim(dr(1))), CInt(Trim(dr(2))), d, boolCompleted, CInt(Trim(dr(5)))))
             End While
             Return al
         Catch ex As SqlCeException
@@ -1018,9 +1004,9 @@ Partial Public Class AppObjDAL
         Dim dr As SqlCeDataReader
         Dim cmd As SqlCeCommand
         Dim strSql As String
-        Dim al As New ObjHistory
+        Dim objHistoryRecord As New ObjHistory
         Dim d As Date
-        Dim T As Boolean
+        Dim boolCompleted As Boolean
 
         strSql = "SELECT TestID, UserID, RID, TestDate, Completed, Percentage FROM  History where RID = '" & RID.ToString & "' "
 
@@ -1030,13 +1016,13 @@ Partial Public Class AppObjDAL
             If dr.Read() Then
                 d = Date.Parse(Trim(dr(3)))
                 If Trim(dr(4)) = "True" Then
-                    T = True
+                    boolCompleted = True
                 Else
-                    T = False
+                    boolCompleted = False
                 End If
-                al = New ObjHistory(Trim(dr(0)), CInt(Trim(dr(1))), CInt(Trim(dr(2))), d, T, CInt(Trim(dr(5))))
+                objHistoryRecord = New ObjHistory(Trim(dr(0)), CInt(Trim(dr(1))), CInt(Trim(dr(2))), d, boolCompleted, CInt(Trim(dr(5))))
             End If
-            Return al
+            Return objHistoryRecord
         Catch ex As SqlCeException
             MsgBox(ex.Message)
             Throw ex
@@ -1073,7 +1059,6 @@ Partial Public Class AppObjDAL
             End If
 
         Catch ex As SqlCeException
-            Dim str As String = ex.Message
             Throw ex
         Catch ex As Exception
             Throw ex
@@ -1186,7 +1171,7 @@ Partial Public Class AppObjDAL
         Dim dr As SqlCeDataReader
         Dim cmd As SqlCeCommand
         Dim strSql As String
-        Dim al As objHelpChapter
+        Dim objChapter As objHelpChapter
 
         strSql = "SELECT  ChapterID, Title, Description FROM HelpChapters where ChapterID = '" & ID.ToString & "'"
 
@@ -1194,11 +1179,11 @@ Partial Public Class AppObjDAL
         Try
             dr = cmd.ExecuteReader()
             If dr.Read() Then
-                al = New objHelpChapter(Trim(dr(1)), Trim(dr(2)), CInt(Trim(dr(0))))
+                objChapter = New objHelpChapter(Trim(dr(1)), Trim(dr(2)), CInt(Trim(dr(0))))
             Else
-                al = Nothing
+                objChapter = Nothing
             End If
-            Return al
+            Return objChapter
         Catch ex As SqlCeException
             MsgBox(ex.Message)
             Throw ex

@@ -31,10 +31,10 @@ Public Class BaseObjDAL
               "Timer FROM MasterTests ORDER BY ID"
 
         ' Create a command object
-        Dim myD As New SqlCeCommand
+        Dim cmd As New SqlCeCommand
         Try
-            myD = New SqlCeCommand(SQL, CN)
-            Dim dr As SqlCeDataReader = myD.ExecuteReader
+            cmd = New SqlCeCommand(SQL, CN)
+            Dim dr As SqlCeDataReader = cmd.ExecuteReader
             If Not (dr Is Nothing) Then
                 ' Only tests with an empty Base get their own database and entry. The path is
                 ' SQL_CE_TestsRoot plus the trimmed TestID plus ".sdf", so TestID "PPL" gives
@@ -60,22 +60,21 @@ Public Class BaseObjDAL
             Else
                 Throw New System.Exception("BaseGetTests : Cannot create SqlServerCe.SqlCeDataReader")
             End If
-            ' Exit Try still runs Finally, so myD is disposed on every path.
+            ' Exit Try still runs Finally, so cmd is disposed on every path.
             Exit Try
         Catch eSQL As SqlCeException
-            Dim s As String = eSQL.Message
             Throw eSQL
         Catch eX As Exception
             Throw eX
         Finally
             ' Release resources
-            myD.Dispose()
+            cmd.Dispose()
         End Try
     End Sub
 
 #End Region
 
-#Region " Properzies and Structures "
+#Region " Properties and Structures "
 
 #Region " CN "
 
@@ -111,12 +110,12 @@ Public Class BaseObjDAL
         Public TestID As String ' the ID of the test
         Public ConnectionT As SqlCeConnection
 
-        Public Sub New(ByVal test As String, ByVal con As String)
+        Public Sub New(ByVal test As String, ByVal strDBPath As String)
             TestID = test
 
             Try
                 Me.ConnectionT = New SqlServerCe.SqlCeConnection( _
-                  "DataSource=" & con & ";" & "Password = {TEST_PASSWORD_PREFIX}" & test & "{TEST_PASSWORD_SUFFIX};")
+                  "DataSource=" & strDBPath & ";" & "Password = {TEST_PASSWORD_PREFIX}" & test & "{TEST_PASSWORD_SUFFIX};")
 
                 ' An open failure only shows a message. The entry is still added, and CNTest
                 ' tries to open it again.

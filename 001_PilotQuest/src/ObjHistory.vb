@@ -104,12 +104,8 @@ Public Class ObjHistory
     ''' text after trimming, or Convert.ToInt32 throws. A Nothing reader gives an empty list.
     ''' </summary>
     Public Function GetReviews() As ArrayList
-        Dim objRev As ObjReview
         Dim objList As New ArrayList
         Dim rdr As System.Data.SqlServerCe.SqlCeDataReader
-        Dim result As ArrayList
-
-        objRev = New ObjReview
 
         rdr = objDAL.GetReviews(_RID)
         If Not rdr Is Nothing Then
@@ -119,8 +115,7 @@ Public Class ObjHistory
             If Not rdr.IsClosed Then rdr.Close()
         End If
         If Not objList Is Nothing Then
-            result = objList
+            Return objList
         End If
-        Return result
     End Function
 End Class

@@ -13,8 +13,8 @@ Imports Settings
 Module Start
 
     ''' <summary>
-    ''' Opens UpdateTests when an update database was found, otherwise the normal UI. Style 16 shows
-    ''' the error with the critical icon.
+    ''' Opens UpdateTests when an update database was found, otherwise the normal UI. An error is
+    ''' shown with the critical icon.
     ''' </summary>
     Sub Main()
 
@@ -26,13 +26,13 @@ Module Start
             Try
                 Application.Run(New UpdateTests)
             Catch ex As Exception
-                MsgBox(ex.Message, 16)
+                MsgBox(ex.Message, MsgBoxStyle.Critical)
             End Try
         Else
             Try
                 Application.Run(New BaseUIObject)
             Catch ex As Exception
-                MsgBox(ex.Message, 16)
+                MsgBox(ex.Message, MsgBoxStyle.Critical)
             End Try
         End If
 
@@ -49,7 +49,7 @@ Module Start
         Common.SQL_CE_PilotQuestDB = CurrentDir & "\Data\PilotQuest.sdf"
         Common.SQL_CE_TestsRoot = CurrentDir & "\Data\"
 
-        Dim strValue1 As String
+        Dim strUpdateFile As String
         Try
             ' Runs before the Updates folder is scanned, because it may create, fill or replace
             ' that folder.
@@ -60,13 +60,13 @@ Module Start
 
         Dim strUDocumentsDir As String = Common.BaseDir & "\Updates"
 
-        'infomation about the Database, its name - for updating the database
+        'information about the Database, its name - for updating the database
         If Directory.Exists(strUDocumentsDir) Then
             Dim Sources As String() = Directory.GetFiles(strUDocumentsDir, "*.sdf")
             If Not Sources Is Nothing AndAlso Sources.Length > 0 Then
-                strValue1 = Sources(0)
+                strUpdateFile = Sources(0)
                 ' File name without its ".sdf" extension. Example: "\A\Q2.sdf" gives "Q2".
-                Common.UTest = Path.GetFileNameWithoutExtension(strValue1)
+                Common.UTest = Path.GetFileNameWithoutExtension(strUpdateFile)
                 'Test if Data is updated with a new database
                 If File.Exists(strUDocumentsDir & "\" & Common.UTest & ".sdf") Then
                     Common.SQL_CE_PQDB = CurrentDir & "\Updates\" & Common.UTest & ".sdf"
@@ -89,7 +89,7 @@ Module Start
         Try
             Dim appInstallDir As String = inst.GetInstallDir("ZALRARO CORP PilotQuest")
             Dim appInstallDirUpdate As String = inst.GetInstallDir("ZALRARO CORP PilotQuest Test")
-            'if the product had been uninstallied then there is nothing to update to
+            'if the product had been uninstalled then there is nothing to update to
             If appInstallDir = "" Or appInstallDirUpdate = "" Then
                 Return (False)
             End If
@@ -163,9 +163,9 @@ Module Start
                     End If
                 End If
                 'Start copy the TImg directory
-                Dim str1 As String() = appInstallDirUpdate.Split("\")
-                Dim str2 As String() = appInstallDir.Split("\")
-                If str1(1) <> str2(1) Then
+                Dim UpdatesAppInsl As String() = appInstallDirUpdate.Split("\")
+                Dim strAppInsl As String() = appInstallDir.Split("\")
+                If UpdatesAppInsl(1) <> strAppInsl(1) Then
                     'that means the default path for the two versions is different
                     If Directory.Exists(appInstallDirUpdate & "\TImg\PQ_Trial") Then
                         Dim Sources As String() = Directory.GetFiles(appInstallDirUpdate & "\TImg\PQ_Trial")

@@ -244,7 +244,6 @@ Public Class Test
             drRS = IDAL.GetQuestions(_TestID)
         End If
 
-        Dim objTMP As QStatus
         Dim objCst As CustomTestAttributes
         ' If no reader comes back, _QuestStatusList stays Nothing. ProcessOrderList then fails and
         ' shows the error in its message box.
@@ -252,15 +251,13 @@ Public Class Test
             _QuestStatusList = New ArrayList
             Do While drRS.Read
                 If _Base = "" Then
-                    objTMP = New QStatus(drRS("QuestID"), drRS("CatID"))
-                    _QuestStatusList.Add(objTMP)
+                    _QuestStatusList.Add(New QStatus(drRS("QuestID"), drRS("CatID")))
                 Else
                     ' A question is kept only if its CatID matches a "Category" attribute. It is
                     ' added once for each matching attribute.
                     For Each objCst In _CustomTestAttributes
                         If objCst.Type = "Category" And objCst.Code = Trim(drRS("CatID")) Then
-                            objTMP = New QStatus(drRS("QuestID"), drRS("CatID"))
-                            _QuestStatusList.Add(objTMP)
+                            _QuestStatusList.Add(New QStatus(drRS("QuestID"), drRS("CatID")))
                         End If
                     Next
                 End If
@@ -285,7 +282,6 @@ Public Class Test
     Public Function GetCategories(ByVal _strTestID As String) As ArrayList
         Dim _cat As ArrayList
         Dim drRS As SqlServerCe.SqlCeDataReader
-        Dim objTMP As Category
 
         drRS = IDAL.GetCategories(_strTestID)
 
@@ -293,9 +289,7 @@ Public Class Test
             _cat = New ArrayList
             Do While drRS.Read
 
-                objTMP = New Category(drRS("CatID"), drRS("Description"))
-
-                _cat.Add(objTMP)
+                _cat.Add(New Category(drRS("CatID"), drRS("Description")))
             Loop
             If drRS.IsClosed = False Then
                 drRS.Close()
@@ -312,7 +306,7 @@ Public Class Test
     ''' </summary>
     Private Sub ProcessOrderList()
         Try
-            Dim tmp As Integer
+            Dim intRandomIndex As Integer
             Dim counter As Integer
             If Trim(_NumberOfQuestions) = "All" Then
                 counter = _QuestStatusList.Count
@@ -333,9 +327,9 @@ Public Class Test
                     Randomize()
                     ' Picks an index from 0 to Count-1, then removes that item, so no question is
                     ' picked twice. The source list shrinks by one on each pass.
-                    tmp = Int(_QuestStatusList.Count * Rnd() + 0)
-                    lstTmp.Insert(i, _QuestStatusList(tmp))
-                    _QuestStatusList.RemoveAt(tmp)
+                    intRandomIndex = Int(_QuestStatusList.Count * Rnd() + 0)
+                    lstTmp.Insert(i, _QuestStatusList(intRandomIndex))
+                    _QuestStatusList.RemoveAt(intRandomIndex)
 
                 Else
                     lstTmp.Insert(i, _QuestStatusList(i))
@@ -405,19 +399,19 @@ Public Class Test
                 'is it custom or standard test
                 Dim cst_std As String = drRS("SMKCode")
 
-                Dim SMK As String
+                Dim CFR As String
                 Dim SMKTitle As String
                 Dim CFRTitle As String
                 ' Databases without the chapter columns still load. Those fields are left blank
                 ' and the user is told.
                 Try
 
-                    SMK = drRS("CFRCode")
+                    CFR = drRS("CFRCode")
                     SMKTitle = drRS("SMKDescription")
                     CFRTitle = drRS("CFRDescription")
                 Catch
                     'quick fix to be able to open db which was missing values for the chapter columns
-                    SMK = ""
+                    CFR = ""
                     SMKTitle = ""
                     CFRTitle = ""
                     MessageBox.Show("Database is missing some chapter information. Continue!", "PilotQuest")
@@ -426,7 +420,7 @@ Public Class Test
 
                 ' If building the Question fails, the message is shown and Nothing is returned.
                 Try
-                    objQ = New Question(drRS("QuestID"), drRS("TestID"), drRS("CatID"), drRS("Overview"), drRS("Img"), drRS("mImg"), CInt(drRS("Ord")), drRS("SMKCode"), SMKTitle, SMK, CFRTitle)
+                    objQ = New Question(drRS("QuestID"), drRS("TestID"), drRS("CatID"), drRS("Overview"), drRS("Img"), drRS("mImg"), CInt(drRS("Ord")), drRS("SMKCode"), SMKTitle, CFR, CFRTitle)
                 Catch ex As Exception
                     MessageBox.Show(ex.Message)
                 End Try
@@ -568,16 +562,13 @@ Public Class Test
     Function GetAttributes(ByVal _strTestID As String) As ArrayList
         Dim _Attributes As ArrayList
         Dim drRS As SqlServerCe.SqlCeDataReader
-        Dim objTMP As CustomTestAttributes
 
         drRS = IDAL.GetAttributes(_strTestID)
 
         If IsNothing(drRS) = False Then
             _Attributes = New ArrayList
             Do While drRS.Read
-                objTMP = New CustomTestAttributes(drRS("Type"), drRS("Code"))
-
-                _Attributes.Add(objTMP)
+                _Attributes.Add(New CustomTestAttributes(drRS("Type"), drRS("Code")))
             Loop
             If drRS.IsClosed = False Then
                 drRS.Close()

@@ -189,7 +189,7 @@ Public Class TestUpdate
         ' TestID "0" skips loading, so CategoryList stays Nothing. A derived test (Base set) shows
         ' the base test's categories but its own attributes. Otherwise attributes stay Nothing.
         If Trim(_TestID) <> "0" Then
-            'Load categories and Attributes if withb parent else load the categories of parent
+            'Load categories and Attributes if with parent else load the categories of parent
             If _Base <> "" Then
                 _CategoryList = GetCategories(_Base)
                 _CustomTestAttributes = GetAttributes(_TestID)
@@ -230,15 +230,13 @@ Public Class TestUpdate
             _QuestStatusList = New ArrayList
             While dr.Read
                 If _Base = "" Then
-                    Dim _e_quest_status As New QStatus(dr.Item("QuestID"), dr.Item("CatID"))
-                    _QuestStatusList.Add(_e_quest_status)
+                    _QuestStatusList.Add(New QStatus(dr.Item("QuestID"), dr.Item("CatID")))
                 Else
                     ' A question is added once for each matching attribute row, so duplicate
                     ' attribute rows add it more than once.
                     For Each objAttribute As CustomTestAttributes In _CustomTestAttributes
                         If objAttribute.Type = "Category" And objAttribute.Code = Trim(dr.Item("CatID")) Then
-                            Dim _e_quest_status As New QStatus(dr.Item("QuestID"), dr.Item("CatID"))
-                            _QuestStatusList.Add(_e_quest_status)
+                            _QuestStatusList.Add(New QStatus(dr.Item("QuestID"), dr.Item("CatID")))
                         End If
                     Next
                 End If
@@ -260,19 +258,19 @@ Public Class TestUpdate
     ''' categories.
     ''' </summary>
     Public Function GetCategories(ByVal _strTestID As String) As ArrayList
-        Dim _listCatStatus As ArrayList
+        Dim _listCat As ArrayList
         Dim dr As SqlServerCe.SqlCeDataReader = IUpdateDAL.GetCategories(_strTestID)
         If Not dr Is Nothing Then
-            _listCatStatus = New ArrayList
+            _listCat = New ArrayList
             While dr.Read
-                _listCatStatus.Add(New Category(dr.Item("CatID"), dr.Item("Description")))
+                _listCat.Add(New Category(dr.Item("CatID"), dr.Item("Description")))
             End While
             If Not dr.IsClosed Then
                 dr.Close()
                 dr.Dispose()
             End If
         End If
-        Return _listCatStatus
+        Return _listCat
     End Function
 
 #End Region
@@ -299,16 +297,16 @@ Public Class TestUpdate
                 _NumberOfQuestions = QuestCount
             End If
 
-            'Processing randomizationts
-            Dim oRefNum As Integer
+            'Processing randomization
+            Dim intRandomIndex As Integer
             Dim tmpQuestStatusList As ArrayList = New ArrayList()
             For i As Integer = 0 To QuestCount - 1
                 If _Randomized Then
                     Randomize()
-                    oRefNum = Int(_QuestStatusList.Count * Rnd() + 0)
-                    tmpQuestStatusList.Insert(i, _QuestStatusList.Item(oRefNum))
+                    intRandomIndex = Int(_QuestStatusList.Count * Rnd() + 0)
+                    tmpQuestStatusList.Insert(i, _QuestStatusList.Item(intRandomIndex))
                     ' Removing the picked item keeps a question from being drawn twice.
-                    _QuestStatusList.RemoveAt(oRefNum)
+                    _QuestStatusList.RemoveAt(intRandomIndex)
                 Else
                     ' Unshuffled order keeps the first QuestCount questions in read order.
                     tmpQuestStatusList.Insert(i, _QuestStatusList.Item(i))
@@ -376,8 +374,6 @@ Public Class TestUpdate
         Dim Question As Question
         If Not dr Is Nothing Then
             While dr.Read
-                Dim SMKCode As String = dr.Item("SMKCode")
-                Dim CFRCode As String = dr.Item("CFRCode")
                 Question = New Question(dr.Item("QuestID"), _
                                     dr.Item("TestID"), _
                                     dr.Item("CatID"), _
@@ -433,7 +429,6 @@ Public Class TestUpdate
     ''' </summary>
     Public Function IsQuestionAnswersCorrect() As Boolean
         Dim objStatus As QStatus = _QuestStatusList.Item(_counter)
-        Dim iCorrect As Integer = 0
         Dim isCorrect As Boolean = True 'Check whether all correct answers are selected.
         'Check whether all correct answers have been selected.
         If objStatus.SelectedAnswerIDsList.Count = objStatus.CorrectAnswerIDsList.Count Then
