@@ -419,7 +419,7 @@ Public Class TestView
                 'Display RadioButtons for single answer and CheckBoxes for multiple ones
                 If Me.objQuestion.CorrectAnswerIDsList.Count = 1 Then
                     'Single answer
-                    Dim objRadioButton As New IRadioButton
+                    Dim objRadioButton As New AnswerRadioButton
                     With objRadioButton
                         'Set the AnsID property
                         .AnswerID = CurrentAnswer.AnsID
@@ -440,7 +440,7 @@ Public Class TestView
                     objPanel.Controls.Add(objRadioButton)
                 Else
                     'Multiple answer
-                    Dim objCheckBox As New ICheckBox
+                    Dim objCheckBox As New AnswerCheckBox
 
                     With objCheckBox
                         'Set the AnsID property
@@ -693,7 +693,7 @@ Public Class TestView
     Private Sub HandlerRadioButton_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs)
         'If radiobutton is not checked, do nothing
         'If radiobutton is checked, update corresponding status
-        Dim objRadioButton As IRadioButton = CType(sender, IRadioButton)
+        Dim objRadioButton As AnswerRadioButton = CType(sender, AnswerRadioButton)
         ' Assumes QuestStatusList has an entry for the current question. After Exit For, the loop
         ' variable holds that entry. The same pattern is used in the other status lookups in this
         ' class.
@@ -720,7 +720,7 @@ Public Class TestView
 
     Private Sub HandlerCheckBox_CheckStateChanged(ByVal sender As Object, ByVal e As System.EventArgs)
         'If a checkbox is checked, add its answer. If box is unchecked, remove it
-        Dim objCheckBox As ICheckBox = CType(sender, ICheckBox)
+        Dim objCheckBox As AnswerCheckBox = CType(sender, AnswerCheckBox)
         Dim Qstatus As QStatus
 
         For Each Qstatus In objTest.QuestStatusList
@@ -1247,7 +1247,7 @@ Public Class TestView
     ''' A radio button that carries the answer ID it stands for, read back in
     ''' HandlerRadioButton_CheckedChanged.
     ''' </summary>
-    Private Class IRadioButton
+    Private Class AnswerRadioButton
         Inherits RadioButton
 
         Dim _AnswerID As Integer
@@ -1268,7 +1268,7 @@ Public Class TestView
     ''' A check box that carries the answer ID it stands for, read back in
     ''' HandlerCheckBox_CheckStateChanged.
     ''' </summary>
-    Private Class ICheckBox
+    Private Class AnswerCheckBox
         Inherits System.Windows.Forms.CheckBox
 
         Dim _AnswerID As Integer
