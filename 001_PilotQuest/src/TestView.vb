@@ -352,18 +352,18 @@ Public Class TestView
                 'Process additional images
                 If objQuestion.mImg <> "" Then
 
-                    Dim ArrayOetImageNames(3) As String
+                    Dim ArrayOfImageNames(3) As String
                     ' Split replaces the three-element array, so the length becomes the number of
                     ' comma-separated names. For example, "c^chart.jpg,fig2.jpg" gives two names.
-                    ArrayOetImageNames = objQuestion.mImg.Split(New Char() {","c})
+                    ArrayOfImageNames = objQuestion.mImg.Split(New Char() {","c})
 
                     Dim tmpCounter As Integer
-                    For tmpCounter = 0 To ArrayOetImageNames.Length - 1
+                    For tmpCounter = 0 To ArrayOfImageNames.Length - 1
                         ' A "c^" prefix marks names that the calculator also receives (see the
                         ' Calculator case). Here the prefix is dropped so the name can be opened
                         ' as an image.
-                        If Trim(ArrayOetImageNames(tmpCounter)).StartsWith("c^") Then
-                            ArrayOetImageNames(tmpCounter) = ArrayOetImageNames(tmpCounter).Substring(2)
+                        If Trim(ArrayOfImageNames(tmpCounter)).StartsWith("c^") Then
+                            ArrayOfImageNames(tmpCounter) = ArrayOfImageNames(tmpCounter).Substring(2)
                         End If
                         Dim objPBAdditionalImage As New PictureBox()
                         With objPBAdditionalImage
@@ -374,7 +374,7 @@ Public Class TestView
                             .Size = imlToolBarViewTest.Images.Item(8).Size
                             ' The PictureBox Text carries the file name that AddImage_Clicked
                             ' appends to the picture folder.
-                            .Text = Trim(ArrayOetImageNames(tmpCounter))
+                            .Text = Trim(ArrayOfImageNames(tmpCounter))
                             'Display
                             .Show()
                         End With
@@ -397,7 +397,7 @@ Public Class TestView
                             ' Drops the last four characters, meaning a dot and a three-letter
                             ' extension. For example, "chart.jpg" shows as "Additional Image -
                             ' [chart]".
-                            .Text = "Additional Image - [" & Trim(ArrayOetImageNames(tmpCounter).Substring(0, ArrayOetImageNames(tmpCounter).Length - 4)) & "]"
+                            .Text = "Additional Image - [" & Trim(ArrayOfImageNames(tmpCounter).Substring(0, ArrayOfImageNames(tmpCounter).Length - 4)) & "]"
                             .Font = New Font(FaceFont, SizeFont - 1, System.Drawing.FontStyle.Regular)
                             .ForeColor = Color.Black
                             'Get coordinates for next control and set size
@@ -895,16 +895,16 @@ Public Class TestView
                     End If
                 Case 5
                     'Calculator
-                    Dim ArrayOetImageNames(3) As String
-                    ArrayOetImageNames = Me.objQuestion.mImg.Split(New Char() {","c})
+                    Dim ArrayOfImageNames(3) As String
+                    ArrayOfImageNames = Me.objQuestion.mImg.Split(New Char() {","c})
                     Dim objstring As String
                     Dim iCounter As Integer
-                    For iCounter = 0 To ArrayOetImageNames.Length - 1
-                        If Trim(ArrayOetImageNames(iCounter)).StartsWith("c^") Then
+                    For iCounter = 0 To ArrayOfImageNames.Length - 1
+                        If Trim(ArrayOfImageNames(iCounter)).StartsWith("c^") Then
                             ' Joins the "c^" names with a leading comma. For example,
                             ' "c^a.jpg,b.jpg,c^d.jpg" gives ",a.jpg,d.jpg". Concatenating onto the
                             ' unset string starts the result with ",".
-                            objstring = objstring + "," + Trim(ArrayOetImageNames(iCounter)).Substring(2)
+                            objstring = objstring + "," + Trim(ArrayOfImageNames(iCounter)).Substring(2)
                         End If
                     Next
                     ' This local hides the PicturesDir field and always uses the question's
