@@ -1205,10 +1205,9 @@ Public Class TestView
 
 
         Dim proc_inf As New ProcessInfo
-        Dim str1 As String = "pimg.exe"
         ' The full image path is passed as the command line of pimg.exe. The result is not
         ' checked.
-        CreateProcess(str1, PicturesDir, IntPtr.Zero, IntPtr.Zero, 0, 0, IntPtr.Zero, IntPtr.Zero, New [Byte](128) {}, proc_inf)
+        CreateProcess("pimg.exe", PicturesDir, IntPtr.Zero, IntPtr.Zero, 0, 0, IntPtr.Zero, IntPtr.Zero, New [Byte](128) {}, proc_inf)
         CloseHandle(proc_inf.Process)
         CloseHandle(proc_inf.Thread)
 
