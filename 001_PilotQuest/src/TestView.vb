@@ -954,9 +954,9 @@ Public Class TestView
     Private Sub MenuJump_MenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuItem2.Click, MenuItem4.Click, MenuItem3.Click, MenuItem1.Click
 
         Dim objMenuItem As MenuItem = CType(sender, Windows.Forms.MenuItem)
-        Dim Flag1, Flag2 As Boolean
-        Flag1 = False 'First
-        Flag2 = False 'Next
+        Dim FirstFlag, NextFlag As Boolean
+        FirstFlag = False 'First
+        NextFlag = False 'Next
 
         Dim CurrentFlag As Object = False
 
@@ -971,20 +971,20 @@ Public Class TestView
             'Unanswered
             Case "First Unanswered"
                 MarkedOrUnanswered = "U"
-                Flag1 = True
+                FirstFlag = True
             Case "Next Unanswered"
                 MarkedOrUnanswered = "U"
-                Flag2 = True
+                NextFlag = True
             Case "First Marked"
                 MarkedOrUnanswered = "M"
-                Flag1 = True
+                FirstFlag = True
             Case "Next Marked"
                 MarkedOrUnanswered = "M"
-                Flag2 = True
+                NextFlag = True
         End Select
 
         For Each objQstatus In objTest.QuestStatusList
-            If Flag1 Then
+            If FirstFlag Then
                 If objQstatus.Marked And MarkedOrUnanswered = "M" Then
                     Exit For
                 End If
@@ -997,7 +997,7 @@ Public Class TestView
             ' passed, and that entry is itself never matched. For example, with statuses 1 to 5
             ' and current question 3, only 4 and 5 are checked. There is no wrap-around to the
             ' start.
-            If Flag2 Then
+            If NextFlag Then
                 If CurrentFlag = True Then
 
                     If objQstatus.Marked And MarkedOrUnanswered = "M" Then
