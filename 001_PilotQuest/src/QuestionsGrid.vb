@@ -41,15 +41,15 @@ Public Class QuestionsGrid
 
         ' The order sets the image indices used below: 0 answered, 1 unanswered, 2 marked, 3 help.
         ' A missing file is skipped, which moves every later image down one index.
-        Dim ffDS As New ArrayList
-        ffDS.Add("aqs1.jpg")
-        ffDS.Add("uqs.jpg")
-        ffDS.Add("mqs1.jpg")
-        ffDS.Add("help_bt.jpg")
+        Dim ImageFileNames As New ArrayList
+        ImageFileNames.Add("aqs1.jpg")
+        ImageFileNames.Add("uqs.jpg")
+        ImageFileNames.Add("mqs1.jpg")
+        ImageFileNames.Add("help_bt.jpg")
 
         Dim sFile, ImagePath As String
         Dim SmallImage As System.Drawing.Image
-        For Each sFile In ffDS
+        For Each sFile In ImageFileNames
             ImagePath = Common.strBaseAImgPath & sFile
             If System.IO.File.Exists(ImagePath) Then
                 If SmallImage Is Nothing = False Then
