@@ -85,7 +85,7 @@ Public Class TestScore
         Try
             'Get the list of category objects associated to this test from the TEST object
             'This list was created when the TEST object was instantiated
-            objCategoryList = CType(Common.objTest.CategoryList, ArrayList)
+            objCategoryList = Common.objTest.CategoryList
 
             ' Clearing the panel, resetting its top and removing the scroll bar lets this method
             ' redraw the view from scratch on a form that has already been drawn.
