@@ -88,8 +88,8 @@ Public Class CustomButton
         mainBrush = New SolidBrush(Me.penColor)
         ' Centres the text: an 85-pixel-wide button with 45-pixel-wide text starts it at x 20.
         args.Graphics.DrawString(Me.Text, Me.fontx, mainBrush, _
-        CType((Me.Size.Width - size.Width) / 2.0F, Single), _
-        CType((Me.Size.Height - size.Height) / 2.0F, Single))
+        (Me.Size.Width - size.Width) / 2.0F, _
+        (Me.Size.Height - size.Height) / 2.0F)
     End Sub
     ''' <summary>
     ''' Runs on MouseDown despite its name, so the tap sound plays on press. The stream name must
