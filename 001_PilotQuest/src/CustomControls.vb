@@ -325,8 +325,7 @@ Public Class CustomButton
         ' GetObject returns Nothing for a name not in the "PilotQuest.BaseUIObject" resources, and
         ' the cast then gives Nothing too.
         Dim resource As ResourceManager = New Global.System.Resources.ResourceManager("PilotQuest.BaseUIObject", Global.System.Reflection.Assembly.GetExecutingAssembly())
-        Dim bmp As Bitmap = CType(resource.GetObject(name), Bitmap)
-        Return bmp
+        Return CType(resource.GetObject(name), Bitmap)
     End Function
 
 #End Region
@@ -468,8 +467,7 @@ Public Class CustomBox
     Public Sub New()
         MyBase.New()
         MyBase.Size = _TextSize
-        Dim fnt As New Font(FontFamily.GenericSerif, 9, FontStyle.Regular)
-        Me.Font = fnt
+        Me.Font = New Font(FontFamily.GenericSerif, 9, FontStyle.Regular)
         MyBase.ForeColor = Color.Black
         SetStyle(ControlStyles.SupportsTransparentBackColor, True)
         MyBase.BackColor = Color.Transparent
