@@ -648,7 +648,7 @@ Public Class CustomBox
 End Class
 
 #End Region
-#Region "BUTTON GRAPHICS: CLASS: MISC: STORE GRAPHIC RESSOURCES"
+#Region "BUTTON GRAPHICS: CLASS: MISC: STORE GRAPHIC RESOURCES"
 ''' <summary>
 ''' Holds the active, pushed and disabled images for one button size; the two-argument constructor
 ''' leaves Disabled_G as Nothing.
@@ -673,7 +673,7 @@ Public Class ButtonGraphics
 
 End Class
 #End Region
-#Region "SIP KEBOARD"
+#Region "SIP KEYBOARD"
 ''' <summary>
 ''' Shows and hides the Windows CE soft input panel through coredll.dll.
 ''' </summary>

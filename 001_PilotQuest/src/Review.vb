@@ -29,7 +29,7 @@ Public Class Review
         Public CFRCode As String
     End Class
 
-#Region "Variabels & Properties"
+#Region "Variables & Properties"
     Dim objPanel As Panel
     Dim objScrollBar As VScrollBar
 
