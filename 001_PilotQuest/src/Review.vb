@@ -152,7 +152,7 @@ Public Class Review
         End If
         If Not (objQuestsList Is Nothing OrElse objQuestsList.Count = 0) Then
 
-            Dim ObjReview As ReviewProcessor = New ReviewProcessor("T1", Me.ClientRectangle, intScrollPos)
+            Dim objProcessor As ReviewProcessor = New ReviewProcessor("T1", Me.ClientRectangle, intScrollPos)
 
             If objPanel Is Nothing Then objPanel = New Panel
             Dim CatBox As New CustomBox
@@ -162,28 +162,28 @@ Public Class Review
                     If tempCat.CatID = CInt(_CatID) Then
                         .Text = tempCat.Description
 
-                        ObjReview._Text = .Text
+                        objProcessor._Text = .Text
                     End If
                 Next
 
                 .Font = New Font(Common.objDAL.GetFaceFont, Common.objDAL.GetSizeFont + 1, FontStyle.Bold)
-                ' Each control takes ObjReview's current location before ComputeControlSize is
+                ' Each control takes objProcessor's current location before ComputeControlSize is
                 ' called for it; keep that order for every control.
-                .Location = ObjReview.TCurrentControlLocation
-                .Size = ObjReview.ComputeControlSize(CatBox, "Category")
+                .Location = objProcessor.TCurrentControlLocation
+                .Size = objProcessor.ComputeControlSize(CatBox, "Category")
                 .Refresh()
             End With
             objPanel.Controls.Add(CatBox)
 
-            ObjReview.ComputeControlSize(8, "Spacer")
+            objProcessor.ComputeControlSize(8, "Spacer")
 
             For Each tempCFR In CFRCodesList
                 Dim CFRBox As New CustomBox
                 With CFRBox
                     .Text = tempCFR.CFRCode & " - " & tempCFR.CFRDescription
                     .Font = New Font(Common.objDAL.GetFaceFont, Common.objDAL.GetSizeFont, FontStyle.Regular)
-                    .Location = ObjReview.TCurrentControlLocation
-                    .Size = ObjReview.ComputeControlSize(CFRBox, "CFR")
+                    .Location = objProcessor.TCurrentControlLocation
+                    .Size = objProcessor.ComputeControlSize(CFRBox, "CFR")
                     .Refresh()
                 End With
                 objPanel.Controls.Add(CFRBox)
@@ -193,8 +193,8 @@ Public Class Review
                         With SMKBox
                             .Text = tempSMK.SMKCode & " -" & tempSMK.SMKDescription
                             .Font = New Font(Common.objDAL.GetFaceFont, Common.objDAL.GetSizeFont, FontStyle.Regular)
-                            .Location = ObjReview.TCurrentControlLocation
-                            .Size = ObjReview.ComputeControlSize(SMKBox, "SMK")
+                            .Location = objProcessor.TCurrentControlLocation
+                            .Size = objProcessor.ComputeControlSize(SMKBox, "SMK")
                             .Refresh()
                         End With
                         objPanel.Controls.Add(SMKBox)
@@ -206,15 +206,15 @@ Public Class Review
                                 With LabelQuestion
                                     .ID = Trim(tempQuest.QuestID)
                                     .CText = Trim(tempQuest.QuestID) & ". "
-                                    ObjReview._Text = .CText
+                                    objProcessor._Text = .CText
                                     .CFont = New Font(Common.objDAL.GetFaceFont, Common.objDAL.GetSizeFont, FontStyle.Underline)
                                     If IsAnswerCorrect(tempQuest.QuestID) Then
                                         .CForeColor = Color.Blue
                                     Else
                                         .CForeColor = Color.Red
                                     End If
-                                    .Location = ObjReview.TCurrentControlLocation
-                                    .CSize = ObjReview.ComputeControlSize(.CText.Length(), "CLink")
+                                    .Location = objProcessor.TCurrentControlLocation
+                                    .CSize = objProcessor.ComputeControlSize(.CText.Length(), "CLink")
                                     .Show()
                                 End With
                                 ' Removing first leaves exactly one Click subscription.
@@ -225,16 +225,16 @@ Public Class Review
                         Next
                         ' Ends the row of question links for this SMK before the next group
                         ' starts.
-                        ObjReview.LineFeed("SMK")
+                        objProcessor.LineFeed("SMK")
                     End If
                 Next
-                ObjReview.LineFeed("CFR")
+                objProcessor.LineFeed("CFR")
             Next
-            objPanel.Size = ObjReview.TPanelSize
+            objPanel.Size = objProcessor.TPanelSize
             Me.Controls.Add(objPanel)
             objPanel.Show()
 
-            If ObjReview.ScrollBar = True Then
+            If objProcessor.ScrollBar = True Then
                 If objScrollBar Is Nothing Then objScrollBar = New VScrollBar
                 objScrollBar.Value = 0
                 objScrollBar.Height = ClientArea.Height
