@@ -397,9 +397,9 @@ Public Class NAGraph
         Height = oSize.Height
         Width = oSize.Width
     End Sub
-    Private Sub ScoreLineGraph_Paint(ByVal sender As Object, ByVal e As PaintEventArgs) Handles MyBase.Paint
-        Dim FillBrushRest As New Pen(Color.DimGray)
-        e.Graphics.DrawRectangle(FillBrushRest, Me.ClientRectangle)
+    Private Sub NAGraph_Paint(ByVal sender As Object, ByVal e As PaintEventArgs) Handles MyBase.Paint
+        Dim BorderPen As New Pen(Color.DimGray)
+        e.Graphics.DrawRectangle(BorderPen, Me.ClientRectangle)
     End Sub
 End Class
 #End Region
