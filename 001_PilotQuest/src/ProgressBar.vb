@@ -30,19 +30,19 @@ Public Class ProgressBar
         End Set
     End Property
 
-    Private Sub SetValue_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles MyBase.Paint
+    Private Sub ProgressBar_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles MyBase.Paint
 
         Dim cWhite As New SolidBrush(Color.White)
         Dim cBackcolor As New SolidBrush(Color.DarkBlue)
         Dim pBox As New Pen(Color.Black)
         e.Graphics.DrawRectangle(pBox, Me.ClientRectangle)
-        Dim staticSize As Int32
+        Dim fillWidth As Int32
         Dim objGraph As Rectangle
 
         ' Int rounds down; for example, 140 times 33/100 is 46.2, which gives a fill 46 wide. The
         ' percentage is not clamped here, so 150 gives 210 and the control's bounds cut it off.
-        staticSize = Int(Me.ClientRectangle.Size.Width * (Me._intPercentage / 100))
-        objGraph = New Rectangle(Me.ClientRectangle.X, Me.ClientRectangle.Y, staticSize, 8)
+        fillWidth = Int(Me.ClientRectangle.Size.Width * (Me._intPercentage / 100))
+        objGraph = New Rectangle(Me.ClientRectangle.X, Me.ClientRectangle.Y, fillWidth, 8)
         e.Graphics.FillRectangle(cBackcolor, objGraph)
         cWhite.Dispose()
         cBackcolor.Dispose()
