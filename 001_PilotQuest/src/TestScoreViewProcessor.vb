@@ -331,9 +331,9 @@ Public Class TestScoreViewProcessor
     ''' </summary>
     Public Function GetHeightText(ByVal g As Graphics, ByVal text As String, ByVal f As Font, ByVal desWidth As Integer) As Integer
         'desWidth la width quy định chữ xuống hàng
-        Dim strEmpty As String = "       "
+        Dim strTABBuffer As String = "       "
         'thay thế dấu tab bằng 7 ký tự trắng
-        text = text.Replace("" & Chr(9) & "", strEmpty)
+        text = text.Replace("" & Chr(9) & "", strTABBuffer)
         'index: vi trí ký tự đang duyệt , sLineText: chuỗi text gồm ký tự đang duyệt và các ký tự liền trước nó
         Dim index As Integer = 1, sLineText As String, sText As String = text
         'nBreakCharIdx: vị trí ký tự trắng; nTextWidth: width của text
