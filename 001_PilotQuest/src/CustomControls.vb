@@ -79,8 +79,6 @@ Public Class CustomButton
     End Sub
     Public Sub OnLabelPaint(ByVal sender As Object, ByVal args As System.Windows.Forms.PaintEventArgs) Handles MyBase.Paint
         Dim g As Graphics = args.Graphics
-        Dim bottom As Integer = Me.Size.Height - 1
-        Dim right As Integer = Me.Size.Width - 1
         ' The image is drawn at its own size from the top-left corner and is not scaled to the
         ' control.
         g.DrawImage(Me.ImageBack, 0, 0)
@@ -509,7 +507,6 @@ Public Class CustomBox
         rectox.Height = _TextHeight
 
         Dim test As String = "Q"    ' //this test is to see what is the line height
-        Dim r As New RectangleF()
         Dim b As New Bitmap(1, 1)
         Dim g As Graphics = Graphics.FromImage(b)
         Dim fsize As SizeF = g.MeasureString(test, _Font)

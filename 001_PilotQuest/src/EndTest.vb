@@ -70,7 +70,6 @@ Public Class EndTest
         Dim CntMark As Integer
         Dim CntUnans As Integer
         Dim objQStatus As QStatus
-        Dim arrStatus As New ArrayList
 
         If Common.objTest.QuestStatusList.Count > 0 Then
             For Each objQStatus In Common.objTest.QuestStatusList

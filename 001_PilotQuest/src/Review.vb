@@ -267,7 +267,6 @@ Public Class Review
     ''' selected {5,2} is right; selected {2} fails on the count.
     ''' </summary>
     Public Function IsAnswerCorrect(ByVal QuestID As Integer) As Boolean
-        Dim i As Integer = 0
         Dim tempQStatus As QStatus
         For Each tempQStatus In Common.objTest.QuestStatusList
             If tempQStatus.QuestID = QuestID Then

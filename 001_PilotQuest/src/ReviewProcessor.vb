@@ -109,7 +109,6 @@ Public Class ReviewProcessor
         ' A 1x1 bitmap is used only to get a Graphics that can measure text.
         Dim bmpTemp As New Bitmap(1, 1)
         Dim g As Graphics = Graphics.FromImage(bmpTemp)
-        Dim strChar As String = "Q"
         Select Case ViewElement
             Case "Category"
                 Dim CategorySize As Size

@@ -130,7 +130,6 @@ Public Class ViewProcessor
         ' are disposed before returning.
         Dim bm As Bitmap = New Bitmap(1, 1) ' The dummy bitmap used to compute control size
         Dim objGraphics As Graphics = System.Drawing.Graphics.FromImage(bm) ' The graphics object used to measure the text
-        Dim overhang As String = "Q"
         Select Case ViewElement
             Case "Category"
                 objSize.Width = _PanelSize.Width - _CurrentControlLocation.X
