@@ -90,10 +90,10 @@ Public Class CustomButton
         (Me.Size.Height - size.Height) / 2.0F)
     End Sub
     ''' <summary>
-    ''' Runs on MouseDown despite its name, so the tap sound plays on press. The stream name must
+    ''' Runs on MouseDown, so the tap sound plays on press. The stream name must
     ''' match the manifest resource name of the embedded wave file.
     ''' </summary>
-    Public Sub CustomButton_MouseClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MyBase.MouseDown
+    Public Sub CustomButton_MouseDownSound(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MyBase.MouseDown
         Dim s As New Sound(Assembly.GetExecutingAssembly().GetManifestResourceStream("PilotQuest.O1Tap.wav"))
         s.Play()
     End Sub
