@@ -238,7 +238,7 @@ Public Class ReviewProcessor
         'desWidth la width quy định chữ xuống hàng
         Dim strTABBuffer As String = "       "
         'thay thế dấu tab bằng 7 ký tự trắng
-        text = text.Replace(Chr(9), strTABBuffer)
+        text = text.Replace(vbTab, strTABBuffer)
         'index: vi trí ký tự đang duyệt , sLineText: chuỗi text gồm ký tự đang duyệt và các ký tự liền trước nó
         Dim index As Integer = 1, sLineText As String, sText As String = text
         'nBreakCharIdx: vị trí ký tự trắng; nTextWidth: width của text
@@ -260,7 +260,7 @@ Public Class ReviewProcessor
                 'lấy 1 chuỗi có độ dài là biến index trong text
                 sLineText = sText.Substring(0, index)
                 'chỉ số xuống dòng trong chuỗi trên
-                nEnterCharIdx = sLineText.LastIndexOf(Chr(13) & Chr(10))
+                nEnterCharIdx = sLineText.LastIndexOf(vbCrLf)
                 'nếu chuỗi có xuống dòng
                 If (nEnterCharIdx >= 0) Then
                     nCountLine += 1
@@ -300,7 +300,7 @@ Public Class ReviewProcessor
                 'lấy 1 chuỗi có độ dài là biến index trong text
                 sLineText = sText.Substring(0, index)
                 'chỉ số xuống dòng trong chuỗi trên
-                nEnterCharIdx = sLineText.LastIndexOf(Chr(13) & Chr(10))
+                nEnterCharIdx = sLineText.LastIndexOf(vbCrLf)
                 'nếu chuỗi có xuống dòng
                 If (nEnterCharIdx >= 0) Then
                     nCountLine += 1

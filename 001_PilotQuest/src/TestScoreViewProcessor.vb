@@ -333,7 +333,7 @@ Public Class TestScoreViewProcessor
         'desWidth la width quy định chữ xuống hàng
         Dim strTABBuffer As String = "       "
         'thay thế dấu tab bằng 7 ký tự trắng
-        text = text.Replace("" & Chr(9) & "", strTABBuffer)
+        text = text.Replace(vbTab, strTABBuffer)
         'index: vi trí ký tự đang duyệt , sLineText: chuỗi text gồm ký tự đang duyệt và các ký tự liền trước nó
         Dim index As Integer = 1, sLineText As String, sText As String = text
         'nBreakCharIdx: vị trí ký tự trắng; nTextWidth: width của text
@@ -362,7 +362,7 @@ Public Class TestScoreViewProcessor
                 'lấy 1 chuỗi có độ dài là biến index trong text
                 sLineText = sText.Substring(0, index)
                 'chỉ số xuống dòng trong chuỗi trên
-                nEnterCharIdx = sLineText.LastIndexOf(Chr(10))
+                nEnterCharIdx = sLineText.LastIndexOf(ControlChars.Lf)
                 'nếu chuỗi có xuống dòng
                 If (nEnterCharIdx >= 0) Then
                     nCountLine += 1
@@ -402,7 +402,7 @@ Public Class TestScoreViewProcessor
                 'lấy 1 chuỗi có độ dài là biến index trong text
                 sLineText = sText.Substring(0, index)
                 'chỉ số xuống dòng trong chuỗi trên
-                nEnterCharIdx = sLineText.LastIndexOf(Chr(10))
+                nEnterCharIdx = sLineText.LastIndexOf(ControlChars.Lf)
                 'nếu chuỗi có xuống dòng
                 If (nEnterCharIdx >= 0) Then
                     nCountLine += 1
