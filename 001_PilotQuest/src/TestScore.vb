@@ -493,10 +493,10 @@ Public Class TestScore
     Private Function GetUserName(ByVal ID As Integer) As String
         ' If no user matches, the function returns Nothing and the label reads only "Name: ". The
         ' stored UserID is converted with CDbl before being compared with the integer ID.
-        Dim myUsersEnumerator As IDName
-        For Each myUsersEnumerator In Common._objApp.Users
-            If CDbl(myUsersEnumerator.UserID) = ID Then
-                GetUserName = myUsersEnumerator.UserName
+        Dim objUser As IDName
+        For Each objUser In Common._objApp.Users
+            If CDbl(objUser.UserID) = ID Then
+                GetUserName = objUser.UserName
                 Exit For
             End If
         Next
