@@ -79,8 +79,6 @@ Public Class CustomButton
     End Sub
     Public Sub OnLabelPaint(ByVal sender As Object, ByVal args As System.Windows.Forms.PaintEventArgs) Handles MyBase.Paint
         Dim g As Graphics = args.Graphics
-        Dim bottom As Integer = Me.Size.Height - 1
-        Dim right As Integer = Me.Size.Width - 1
         ' The image is drawn at its own size from the top-left corner and is not scaled to the
         ' control.
         g.DrawImage(Me.ImageBack, 0, 0)
@@ -88,14 +86,14 @@ Public Class CustomButton
         mainBrush = New SolidBrush(Me.penColor)
         ' Centres the text: an 85-pixel-wide button with 45-pixel-wide text starts it at x 20.
         args.Graphics.DrawString(Me.Text, Me.fontx, mainBrush, _
-        CType((Me.Size.Width - size.Width) / 2.0F, Single), _
-        CType((Me.Size.Height - size.Height) / 2.0F, Single))
+        (Me.Size.Width - size.Width) / 2.0F, _
+        (Me.Size.Height - size.Height) / 2.0F)
     End Sub
     ''' <summary>
-    ''' Runs on MouseDown despite its name, so the tap sound plays on press. The stream name must
+    ''' Runs on MouseDown, so the tap sound plays on press. The stream name must
     ''' match the manifest resource name of the embedded wave file.
     ''' </summary>
-    Public Sub CustomButton_MouseClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MyBase.MouseDown
+    Public Sub CustomButton_MouseDownSound(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MyBase.MouseDown
         Dim s As New Sound(Assembly.GetExecutingAssembly().GetManifestResourceStream("PilotQuest.O1Tap.wav"))
         s.Play()
     End Sub
@@ -325,8 +323,7 @@ Public Class CustomButton
         ' GetObject returns Nothing for a name not in the "PilotQuest.BaseUIObject" resources, and
         ' the cast then gives Nothing too.
         Dim resource As ResourceManager = New Global.System.Resources.ResourceManager("PilotQuest.BaseUIObject", Global.System.Reflection.Assembly.GetExecutingAssembly())
-        Dim bmp As Bitmap = CType(resource.GetObject(name), Bitmap)
-        Return bmp
+        Return CType(resource.GetObject(name), Bitmap)
     End Function
 
 #End Region
@@ -468,8 +465,7 @@ Public Class CustomBox
     Public Sub New()
         MyBase.New()
         MyBase.Size = _TextSize
-        Dim fnt As New Font(FontFamily.GenericSerif, 9, FontStyle.Regular)
-        Me.Font = fnt
+        Me.Font = New Font(FontFamily.GenericSerif, 9, FontStyle.Regular)
         MyBase.ForeColor = Color.Black
         SetStyle(ControlStyles.SupportsTransparentBackColor, True)
         MyBase.BackColor = Color.Transparent
@@ -511,7 +507,6 @@ Public Class CustomBox
         rectox.Height = _TextHeight
 
         Dim test As String = "Q"    ' //this test is to see what is the line height
-        Dim r As New RectangleF()
         Dim b As New Bitmap(1, 1)
         Dim g As Graphics = Graphics.FromImage(b)
         Dim fsize As SizeF = g.MeasureString(test, _Font)
@@ -650,7 +645,7 @@ Public Class CustomBox
 End Class
 
 #End Region
-#Region "BUTTON GRAPHICS: CLASS: MISC: STORE GRAPHIC RESSOURCES"
+#Region "BUTTON GRAPHICS: CLASS: MISC: STORE GRAPHIC RESOURCES"
 ''' <summary>
 ''' Holds the active, pushed and disabled images for one button size; the two-argument constructor
 ''' leaves Disabled_G as Nothing.
@@ -675,7 +670,7 @@ Public Class ButtonGraphics
 
 End Class
 #End Region
-#Region "SIP KEBOARD"
+#Region "SIP KEYBOARD"
 ''' <summary>
 ''' Shows and hides the Windows CE soft input panel through coredll.dll.
 ''' </summary>

@@ -109,7 +109,6 @@ Public Class ReviewProcessor
         ' A 1x1 bitmap is used only to get a Graphics that can measure text.
         Dim bmpTemp As New Bitmap(1, 1)
         Dim g As Graphics = Graphics.FromImage(bmpTemp)
-        Dim strChar As String = "Q"
         Select Case ViewElement
             Case "Category"
                 Dim CategorySize As Size
@@ -237,9 +236,9 @@ Public Class ReviewProcessor
     ''' </summary>
     Public Function GetHeightText(ByVal g As Graphics, ByVal text As String, ByVal f As Font, ByVal desWidth As Integer) As Integer
         'desWidth la width quy định chữ xuống hàng
-        Dim strEmpty As String = "       "
+        Dim strTABBuffer As String = "       "
         'thay thế dấu tab bằng 7 ký tự trắng
-        text = text.Replace(Chr(9), strEmpty)
+        text = text.Replace(vbTab, strTABBuffer)
         'index: vi trí ký tự đang duyệt , sLineText: chuỗi text gồm ký tự đang duyệt và các ký tự liền trước nó
         Dim index As Integer = 1, sLineText As String, sText As String = text
         'nBreakCharIdx: vị trí ký tự trắng; nTextWidth: width của text
@@ -261,7 +260,7 @@ Public Class ReviewProcessor
                 'lấy 1 chuỗi có độ dài là biến index trong text
                 sLineText = sText.Substring(0, index)
                 'chỉ số xuống dòng trong chuỗi trên
-                nEnterCharIdx = sLineText.LastIndexOf(Chr(13) & Chr(10))
+                nEnterCharIdx = sLineText.LastIndexOf(vbCrLf)
                 'nếu chuỗi có xuống dòng
                 If (nEnterCharIdx >= 0) Then
                     nCountLine += 1
@@ -301,7 +300,7 @@ Public Class ReviewProcessor
                 'lấy 1 chuỗi có độ dài là biến index trong text
                 sLineText = sText.Substring(0, index)
                 'chỉ số xuống dòng trong chuỗi trên
-                nEnterCharIdx = sLineText.LastIndexOf(Chr(13) & Chr(10))
+                nEnterCharIdx = sLineText.LastIndexOf(vbCrLf)
                 'nếu chuỗi có xuống dòng
                 If (nEnterCharIdx >= 0) Then
                     nCountLine += 1

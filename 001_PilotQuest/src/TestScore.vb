@@ -85,7 +85,7 @@ Public Class TestScore
         Try
             'Get the list of category objects associated to this test from the TEST object
             'This list was created when the TEST object was instantiated
-            objCategoryList = CType(Common.objTest.CategoryList, ArrayList)
+            objCategoryList = Common.objTest.CategoryList
 
             ' Clearing the panel, resetting its top and removing the scroll bar lets this method
             ' redraw the view from scratch on a form that has already been drawn.
@@ -493,10 +493,10 @@ Public Class TestScore
     Private Function GetUserName(ByVal ID As Integer) As String
         ' If no user matches, the function returns Nothing and the label reads only "Name: ". The
         ' stored UserID is converted with CDbl before being compared with the integer ID.
-        Dim myUsersEnumerator As IDName
-        For Each myUsersEnumerator In Common._objApp.Users
-            If CDbl(myUsersEnumerator.UserID) = ID Then
-                GetUserName = myUsersEnumerator.UserName
+        Dim objUser As IDName
+        For Each objUser In Common._objApp.Users
+            If CDbl(objUser.UserID) = ID Then
+                GetUserName = objUser.UserName
                 Exit For
             End If
         Next

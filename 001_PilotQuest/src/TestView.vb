@@ -352,18 +352,18 @@ Public Class TestView
                 'Process additional images
                 If objQuestion.mImg <> "" Then
 
-                    Dim ArrayOetImageNames(3) As String
+                    Dim ArrayOfImageNames(3) As String
                     ' Split replaces the three-element array, so the length becomes the number of
                     ' comma-separated names. For example, "c^chart.jpg,fig2.jpg" gives two names.
-                    ArrayOetImageNames = objQuestion.mImg.Split(New Char() {","c})
+                    ArrayOfImageNames = objQuestion.mImg.Split(New Char() {","c})
 
                     Dim tmpCounter As Integer
-                    For tmpCounter = 0 To ArrayOetImageNames.Length - 1
+                    For tmpCounter = 0 To ArrayOfImageNames.Length - 1
                         ' A "c^" prefix marks names that the calculator also receives (see the
                         ' Calculator case). Here the prefix is dropped so the name can be opened
                         ' as an image.
-                        If Trim(ArrayOetImageNames(tmpCounter)).StartsWith("c^") Then
-                            ArrayOetImageNames(tmpCounter) = ArrayOetImageNames(tmpCounter).Substring(2)
+                        If Trim(ArrayOfImageNames(tmpCounter)).StartsWith("c^") Then
+                            ArrayOfImageNames(tmpCounter) = ArrayOfImageNames(tmpCounter).Substring(2)
                         End If
                         Dim objPBAdditionalImage As New PictureBox()
                         With objPBAdditionalImage
@@ -374,7 +374,7 @@ Public Class TestView
                             .Size = imlToolBarViewTest.Images.Item(8).Size
                             ' The PictureBox Text carries the file name that AddImage_Clicked
                             ' appends to the picture folder.
-                            .Text = Trim(ArrayOetImageNames(tmpCounter))
+                            .Text = Trim(ArrayOfImageNames(tmpCounter))
                             'Display
                             .Show()
                         End With
@@ -397,7 +397,7 @@ Public Class TestView
                             ' Drops the last four characters, meaning a dot and a three-letter
                             ' extension. For example, "chart.jpg" shows as "Additional Image -
                             ' [chart]".
-                            .Text = "Additional Image - [" & Trim(ArrayOetImageNames(tmpCounter).Substring(0, ArrayOetImageNames(tmpCounter).Length - 4)) & "]"
+                            .Text = "Additional Image - [" & Trim(ArrayOfImageNames(tmpCounter).Substring(0, ArrayOfImageNames(tmpCounter).Length - 4)) & "]"
                             .Font = New Font(FaceFont, SizeFont - 1, System.Drawing.FontStyle.Regular)
                             .ForeColor = Color.Black
                             'Get coordinates for next control and set size
@@ -419,7 +419,7 @@ Public Class TestView
                 'Display RadioButtons for single answer and CheckBoxes for multiple ones
                 If Me.objQuestion.CorrectAnswerIDsList.Count = 1 Then
                     'Single answer
-                    Dim objRadioButton As New IRadioButton
+                    Dim objRadioButton As New AnswerRadioButton
                     With objRadioButton
                         'Set the AnsID property
                         .AnswerID = CurrentAnswer.AnsID
@@ -440,7 +440,7 @@ Public Class TestView
                     objPanel.Controls.Add(objRadioButton)
                 Else
                     'Multiple answer
-                    Dim objCheckBox As New ICheckBox
+                    Dim objCheckBox As New AnswerCheckBox
 
                     With objCheckBox
                         'Set the AnsID property
@@ -693,7 +693,7 @@ Public Class TestView
     Private Sub HandlerRadioButton_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs)
         'If radiobutton is not checked, do nothing
         'If radiobutton is checked, update corresponding status
-        Dim objRadioButton As IRadioButton = CType(sender, IRadioButton)
+        Dim objRadioButton As AnswerRadioButton = CType(sender, AnswerRadioButton)
         ' Assumes QuestStatusList has an entry for the current question. After Exit For, the loop
         ' variable holds that entry. The same pattern is used in the other status lookups in this
         ' class.
@@ -720,7 +720,7 @@ Public Class TestView
 
     Private Sub HandlerCheckBox_CheckStateChanged(ByVal sender As Object, ByVal e As System.EventArgs)
         'If a checkbox is checked, add its answer. If box is unchecked, remove it
-        Dim objCheckBox As ICheckBox = CType(sender, ICheckBox)
+        Dim objCheckBox As AnswerCheckBox = CType(sender, AnswerCheckBox)
         Dim Qstatus As QStatus
 
         For Each Qstatus In objTest.QuestStatusList
@@ -895,16 +895,16 @@ Public Class TestView
                     End If
                 Case 5
                     'Calculator
-                    Dim ArrayOetImageNames(3) As String
-                    ArrayOetImageNames = Me.objQuestion.mImg.Split(New Char() {","c})
+                    Dim ArrayOfImageNames(3) As String
+                    ArrayOfImageNames = Me.objQuestion.mImg.Split(New Char() {","c})
                     Dim objstring As String
                     Dim iCounter As Integer
-                    For iCounter = 0 To ArrayOetImageNames.Length - 1
-                        If Trim(ArrayOetImageNames(iCounter)).StartsWith("c^") Then
+                    For iCounter = 0 To ArrayOfImageNames.Length - 1
+                        If Trim(ArrayOfImageNames(iCounter)).StartsWith("c^") Then
                             ' Joins the "c^" names with a leading comma. For example,
                             ' "c^a.jpg,b.jpg,c^d.jpg" gives ",a.jpg,d.jpg". Concatenating onto the
                             ' unset string starts the result with ",".
-                            objstring = objstring + "," + Trim(ArrayOetImageNames(iCounter)).Substring(2)
+                            objstring = objstring + "," + Trim(ArrayOfImageNames(iCounter)).Substring(2)
                         End If
                     Next
                     ' This local hides the PicturesDir field and always uses the question's
@@ -954,9 +954,9 @@ Public Class TestView
     Private Sub MenuJump_MenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuItem2.Click, MenuItem4.Click, MenuItem3.Click, MenuItem1.Click
 
         Dim objMenuItem As MenuItem = CType(sender, Windows.Forms.MenuItem)
-        Dim Flag1, Flag2 As Boolean
-        Flag1 = False 'First
-        Flag2 = False 'Next
+        Dim FirstFlag, NextFlag As Boolean
+        FirstFlag = False 'First
+        NextFlag = False 'Next
 
         Dim CurrentFlag As Object = False
 
@@ -971,20 +971,20 @@ Public Class TestView
             'Unanswered
             Case "First Unanswered"
                 MarkedOrUnanswered = "U"
-                Flag1 = True
+                FirstFlag = True
             Case "Next Unanswered"
                 MarkedOrUnanswered = "U"
-                Flag2 = True
+                NextFlag = True
             Case "First Marked"
                 MarkedOrUnanswered = "M"
-                Flag1 = True
+                FirstFlag = True
             Case "Next Marked"
                 MarkedOrUnanswered = "M"
-                Flag2 = True
+                NextFlag = True
         End Select
 
         For Each objQstatus In objTest.QuestStatusList
-            If Flag1 Then
+            If FirstFlag Then
                 If objQstatus.Marked And MarkedOrUnanswered = "M" Then
                     Exit For
                 End If
@@ -997,7 +997,7 @@ Public Class TestView
             ' passed, and that entry is itself never matched. For example, with statuses 1 to 5
             ' and current question 3, only 4 and 5 are checked. There is no wrap-around to the
             ' start.
-            If Flag2 Then
+            If NextFlag Then
                 If CurrentFlag = True Then
 
                     If objQstatus.Marked And MarkedOrUnanswered = "M" Then
@@ -1205,10 +1205,9 @@ Public Class TestView
 
 
         Dim proc_inf As New ProcessInfo
-        Dim str1 As String = "pimg.exe"
         ' The full image path is passed as the command line of pimg.exe. The result is not
         ' checked.
-        CreateProcess(str1, PicturesDir, IntPtr.Zero, IntPtr.Zero, 0, 0, IntPtr.Zero, IntPtr.Zero, New [Byte](128) {}, proc_inf)
+        CreateProcess("pimg.exe", PicturesDir, IntPtr.Zero, IntPtr.Zero, 0, 0, IntPtr.Zero, IntPtr.Zero, New [Byte](128) {}, proc_inf)
         CloseHandle(proc_inf.Process)
         CloseHandle(proc_inf.Thread)
 
@@ -1247,7 +1246,7 @@ Public Class TestView
     ''' A radio button that carries the answer ID it stands for, read back in
     ''' HandlerRadioButton_CheckedChanged.
     ''' </summary>
-    Private Class IRadioButton
+    Private Class AnswerRadioButton
         Inherits RadioButton
 
         Dim _AnswerID As Integer
@@ -1268,7 +1267,7 @@ Public Class TestView
     ''' A check box that carries the answer ID it stands for, read back in
     ''' HandlerCheckBox_CheckStateChanged.
     ''' </summary>
-    Private Class ICheckBox
+    Private Class AnswerCheckBox
         Inherits System.Windows.Forms.CheckBox
 
         Dim _AnswerID As Integer
