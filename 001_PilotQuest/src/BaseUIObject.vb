@@ -250,7 +250,7 @@ Public Class BaseUIObject
     '------------------------------------Settings opening-------------------------------------------
     Private Sub btnSettings_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnSettings.Click
         Dim objFrmTsettings As New TSettings
-        objFrmTsettings.ShowTSetings(Me)
+        objFrmTsettings.ShowTSettings(Me)
         ' The background is redrawn after settings return so the user label matches CurrentUser.
         Load_Background()
         Me.Refresh()
@@ -475,7 +475,7 @@ Public Class BaseUIObject
         ' selection.
         SelectUser = True
         Dim objFrmTsettings As New TSettings
-        objFrmTsettings.ShowTSetings(Me)
+        objFrmTsettings.ShowTSettings(Me)
         Load_Background()
     End Sub
     Private Sub btnStats_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnStats.Click

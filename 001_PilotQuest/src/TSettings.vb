@@ -1018,7 +1018,7 @@ Public Class TSettings
     ''' The caller is stored before the modal ShowDialog call, which returns only when the form
     ''' closes.
     ''' </summary>
-    Public Function ShowTSetings(ByVal caller As BaseUIObject)
+    Public Function ShowTSettings(ByVal caller As BaseUIObject)
         'assign caller
         oldform = caller
         Me.ShowDialog()
