@@ -48,7 +48,7 @@ Partial Class TSettings
     Friend WithEvents Label3 As System.Windows.Forms.Label
     Friend WithEvents txtXMLFileName As System.Windows.Forms.TextBox
     Friend WithEvents Label1 As System.Windows.Forms.Label
-    Friend WithEvents lblDatabaseMesage As System.Windows.Forms.Label
+    Friend WithEvents lblDatabaseMessage As System.Windows.Forms.Label
     Friend WithEvents OpenFileDialog2 As System.Windows.Forms.OpenFileDialog
     Friend WithEvents OpenFileDialog1 As System.Windows.Forms.OpenFileDialog
     Friend WithEvents btnRDeleteAll As CustomButton
@@ -99,7 +99,7 @@ Partial Class TSettings
         Me.cmbRUsers = New System.Windows.Forms.ComboBox
         Me.tpAdmin = New System.Windows.Forms.TabPage
         Me.Label3 = New System.Windows.Forms.Label
-        Me.lblDatabaseMesage = New System.Windows.Forms.Label
+        Me.lblDatabaseMessage = New System.Windows.Forms.Label
         Me.txtXMLFileName = New System.Windows.Forms.TextBox
         Me.sbStatus = New System.Windows.Forms.Label
         Me.Label2 = New System.Windows.Forms.Label
@@ -366,7 +366,7 @@ Partial Class TSettings
         'tpAdmin
         '
         Me.tpAdmin.Controls.Add(Me.Label3)
-        Me.tpAdmin.Controls.Add(Me.lblDatabaseMesage)
+        Me.tpAdmin.Controls.Add(Me.lblDatabaseMessage)
         Me.tpAdmin.Controls.Add(Me.txtXMLFileName)
         Me.tpAdmin.Controls.Add(Me.sbStatus)
         Me.tpAdmin.Controls.Add(Me.Label2)
@@ -380,11 +380,11 @@ Partial Class TSettings
         Me.Label3.Size = New System.Drawing.Size(56, 16)
         Me.Label3.Text = "XML Data"
         '
-        'lblDatabaseMesage
+        'lblDatabaseMessage
         '
-        Me.lblDatabaseMesage.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular)
-        Me.lblDatabaseMesage.Location = New System.Drawing.Point(8, 16)
-        Me.lblDatabaseMesage.Size = New System.Drawing.Size(208, 32)
+        Me.lblDatabaseMessage.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular)
+        Me.lblDatabaseMessage.Location = New System.Drawing.Point(8, 16)
+        Me.lblDatabaseMessage.Size = New System.Drawing.Size(208, 32)
         '
         'txtXMLFileName
         '

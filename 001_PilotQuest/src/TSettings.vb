@@ -457,7 +457,7 @@ Public Class TSettings
         If Not _objApp.DBExist Then
             'Message informing user to proceed with DB updating
 
-            Me.lblDatabaseMesage.Text = "There is no database in use at this time. Please update the database !"
+            Me.lblDatabaseMessage.Text = "There is no database in use at this time. Please update the database !"
 
             ' The Admin page, which holds this message, is not among the designer's tabs.
             Me.tbcSettings.TabPages.Add(Me.tpAdmin)
