@@ -40,7 +40,7 @@ Partial Public Class CReview
     End Property
 #End Region
 
-    Private Sub TestScore_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub CReview_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         ' A failure while loading shows its message and closes the form, so the review is never
         ' shown half-built.
