@@ -26,7 +26,7 @@ Partial Public Class CReview
 
 #End Region
 
-#Region "Newly created variables"
+#Region "Events"
     Public Event TerminateTest()
     Public Event ReviewCategory()
     Public Event EndTest()
