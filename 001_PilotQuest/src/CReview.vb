@@ -274,7 +274,7 @@ Partial Public Class CReview
                     objScrollBar.Minimum = 0
                     ' Example: with a panel 500 high and a client area 268 high, Maximum is 500 +
                     ' 60 - 268 = 292. The extra 60 lets the panel's bottom scroll fully into view.
-                    objScrollBar.Maximum = DirectCast(objPanel.Height + 60 - Me.ClientSize.Height, Integer)
+                    objScrollBar.Maximum = objPanel.Height + 60 - Me.ClientSize.Height
                     objScrollBar.SmallChange = 10
                     objScrollBar.LargeChange = 50
                     ' Removing the handler before adding it keeps exactly one handler attached
@@ -296,7 +296,7 @@ Partial Public Class CReview
     Private Sub VScrollBar_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs)
         ' The panel's Top is 5 minus the scroll value. For example, at 0 the top is 5 and at 50 it
         ' is -45.
-        objPanel.Top = DirectCast(0 - objScrollBar.Value + 5, Integer)
+        objPanel.Top = 0 - objScrollBar.Value + 5
     End Sub
 
     Public Overloads Function ShowReview(ByVal caller As Stats)

@@ -164,7 +164,7 @@ Public Class Stats
 
                         With dateSCbox
                             .DataSource = objTestsArray
-                            .DisplayMember = "TestDate".ToString
+                            .DisplayMember = "TestDate"
                             .ValueMember = "RID"
                         End With
                     End If

@@ -306,7 +306,7 @@ Public Class nTestChart
         returnEntity.Text = "<-" + (Me.objTestsArray.Count - startIndex + 1).ToString
         returnEntity.ID = 1
         ' startIndex is never 0 here, because this is only called when CurrentIndex is not 0.
-        returnEntity.Value = CType(total / CType(startIndex, Integer), Integer)
+        returnEntity.Value = CType(total / startIndex, Integer)
 
         returnEntity.Link = "X"
         If returnEntity.Value >= PercentageToPass Then
