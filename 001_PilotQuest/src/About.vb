@@ -53,7 +53,6 @@ Public Class About
     ''' </summary>
     Private Function DisplayView() As Boolean
         Dim objViewProperty As ViewProcessor
-        Dim objScrollBarSize As Size
         Dim DivPanelIndex As Integer = 0
         Dim YR As Integer = 0
         Dim MyClientRect As Rectangle = Me.ClientRectangle

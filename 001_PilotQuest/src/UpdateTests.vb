@@ -117,10 +117,7 @@ Public Class UpdateTests
         End Try
 
 
-        Dim tnoudb As Test
-
         AlTest = New ArrayList()
-        tnoudb = New PilotQuest.Test()
         Try
             AlTest = _objApp.Tests
             ' An empty installed-test list sets first to 1. That skips the overwrite prompt and
