@@ -185,9 +185,8 @@ Public Class About
     Private Sub objLabelCopyright3_Clicked(ByVal sender As Object, ByVal e As EventArgs)
         Dim objCLinkLabel As CLinkLabel = DirectCast(sender, CLinkLabel)
         Dim myProcessInfo As New ProcessInfo
-        Dim CoreDLL As String = "iexplore.exe"
         ' New Byte(128) gives 129 bytes, since VB array bounds are inclusive.
-        CreateProcess(CoreDLL, objCLinkLabel.CText, IntPtr.Zero, IntPtr.Zero, _
+        CreateProcess("iexplore.exe", objCLinkLabel.CText, IntPtr.Zero, IntPtr.Zero, _
                              0, 0, IntPtr.Zero, IntPtr.Zero, New Byte(128) {}, myProcessInfo)
     End Sub
 

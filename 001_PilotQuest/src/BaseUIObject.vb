@@ -364,16 +364,12 @@ Public Class BaseUIObject
                 CreateProcess(f, PICName, Nothing, Nothing, _
                 0, 0, Nothing, Nothing, New Byte(128) {}, proc)
             Else
-                Dim f As String = "Calc.exe"
-                Dim PICName As String = ""
-                CreateProcess(f, PICName, Nothing, Nothing, _
+                CreateProcess("Calc.exe", "", Nothing, Nothing, _
                 0, 0, Nothing, Nothing, New Byte(128) {}, proc)
             End If
         Else
             Dim proc As New ProcessInfo()
-            Dim f As String = "Calc.exe"
-            Dim PICName As String = ""
-            CreateProcess(f, PICName, Nothing, Nothing, _
+            CreateProcess("Calc.exe", "", Nothing, Nothing, _
             0, 0, Nothing, Nothing, New Byte(128) {}, proc)
         End If
     End Sub

@@ -434,12 +434,11 @@ Public Class HelpChapter
         Dim objLinkLabel As CLinkLabel
         objLinkLabel = sender
         Dim pi As New ProcessInfo()
-        Dim File As String = "iexplore.exe"
 
         Dim NamePtr As String = objLinkLabel.CText()
         ' The link text is passed as the command line for iexplore.exe. In VB, New Byte(128)
         ' creates 129 bytes.
-        CreateProcess(File, NamePtr, IntPtr.Zero, IntPtr.Zero, 0, 0, IntPtr.Zero, IntPtr.Zero, New Byte(128) {}, pi)
+        CreateProcess("iexplore.exe", NamePtr, IntPtr.Zero, IntPtr.Zero, 0, 0, IntPtr.Zero, IntPtr.Zero, New Byte(128) {}, pi)
         CloseHandle(pi.Process)
         CloseHandle(pi.Thread)
         objLinkLabel.CText() = NamePtr

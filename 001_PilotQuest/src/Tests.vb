@@ -255,9 +255,7 @@ Public Class Tests
     Private Sub btnRemoveS_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnRemoveS.Click
         If (lstboxSTests.Items.Count > 0) Then
             If (MessageBox.Show("Are you sure you want to remove this test?", Common.AppHeaderName, MessageBoxButtons.YesNo, MessageBoxIcon.None, MessageBoxDefaultButton.Button1)) = DialogResult.Yes Then
-                Dim objTest As Test
-                objTest = CType(lstboxSTests.SelectedItem, Test)
-                Common.objTest = objTest
+                Common.objTest = CType(lstboxSTests.SelectedItem, Test)
                 ' Common.objTest keeps pointing at the removed test after this call.
                 Common.objTest.Remove()
                 Me.ReLoad()

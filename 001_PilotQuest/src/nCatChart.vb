@@ -141,8 +141,7 @@ Public Class nCatChart
 
             ' M starts at 1 and becomes the bar ID, which Bar_MouseDownEvent turns back into a
             ' category index with ID - 1.
-            Dim entity As GraphEntity = New GraphEntity(M, M.ToString(), catavg, ColorsArray(CatPercent), CStr(catavg))
-            FullSet.Add(entity)
+            FullSet.Add(New GraphEntity(M, M.ToString(), catavg, ColorsArray(CatPercent), CStr(catavg)))
 
         Next
 
