@@ -12,7 +12,7 @@ Partial Class BaseUIObject
     Friend WithEvents btnStartTest As CustomButton
     Friend WithEvents ImageList1 As System.Windows.Forms.ImageList
     Friend WithEvents btnSettings As CustomButton
-    Friend WithEvents btnCredits As CustomButton
+    Friend WithEvents btnHelp As CustomButton
     Friend WithEvents PictureBox2 As System.Windows.Forms.PictureBox
     Friend WithEvents Button3 As CustomButton
     Friend WithEvents ImageList2 As System.Windows.Forms.ImageList

@@ -54,21 +54,21 @@ Public Class BaseUIObject
         Button1 = New CustomButton("About", CustomButton.bg90x19, Color.Black)
         btnStartTest = New CustomButton("Start Test", CustomButton.bg110x19, Color.Black, New Font("Tahoma", 9, FontStyle.Bold))
         btnSettings = New CustomButton("Settings", CustomButton.bg90x19, Color.Black)
-        btnCredits = New CustomButton("Help", CustomButton.bg90x19, Color.Black)
+        btnHelp = New CustomButton("Help", CustomButton.bg90x19, Color.Black)
         btnStats = New CustomButton("Reviews", CustomButton.bg90x19, Color.Black)
         Button3 = New CustomButton("Quit", CustomButton.bg90x19, Color.Black)
         btnTests = New CustomButton("Tests", CustomButton.bg90x19, Color.Black)
         Me.ControlPanel.Controls.Add(Button1)
         Me.ControlPanel.Controls.Add(btnStartTest)
         Me.ControlPanel.Controls.Add(btnSettings)
-        Me.ControlPanel.Controls.Add(btnCredits)
+        Me.ControlPanel.Controls.Add(btnHelp)
         Me.ControlPanel.Controls.Add(btnStats)
         Me.ControlPanel.Controls.Add(Button3)
         Me.ControlPanel.Controls.Add(btnTests)
         Button1.BringToFront()
         btnStartTest.BringToFront()
         btnSettings.BringToFront()
-        btnCredits.BringToFront()
+        btnHelp.BringToFront()
         btnStats.BringToFront()
         Button3.BringToFront()
         btnTests.BringToFront()
@@ -78,8 +78,8 @@ Public Class BaseUIObject
         btnStartTest.Size = New System.Drawing.Size(110, 19)
         btnSettings.Location = New System.Drawing.Point(144, 120)
         btnSettings.Size = New System.Drawing.Size(90, 19)
-        btnCredits.Location = New System.Drawing.Point(144, 184)
-        btnCredits.Size = New System.Drawing.Size(90, 19)
+        btnHelp.Location = New System.Drawing.Point(144, 184)
+        btnHelp.Size = New System.Drawing.Size(90, 19)
         btnStats.Location = New System.Drawing.Point(144, 152)
         btnStats.Size = New System.Drawing.Size(90, 19)
         Button3.Location = New System.Drawing.Point(144, 248)
@@ -89,14 +89,14 @@ Public Class BaseUIObject
     End Sub
     Public Sub BaseUIObject_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' Custom Code
-        Dim pbSplashImage As String = strBaseAImgPath & strImSplash
+        Dim strSplashPath As String = strBaseAImgPath & strImSplash
         Dim splashImage As Image
-        If File.Exists(pbSplashImage) Then
+        If File.Exists(strSplashPath) Then
             With pbSplash
                 If Not splashImage Is Nothing Then
                     splashImage.Dispose()
                 End If
-                splashImage = New Bitmap(IO.Path.GetFullPath(pbSplashImage))
+                splashImage = New Bitmap(IO.Path.GetFullPath(strSplashPath))
                 .Image = splashImage
                 .Size = New Size(240, 320)
             End With
@@ -255,8 +255,8 @@ Public Class BaseUIObject
         Load_Background()
         Me.Refresh()
     End Sub
-    '---------------------------------------------Credits code----------------------------------------
-    Private Sub btnCredits_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnCredits.Click
+    '---------------------------------------------Help code----------------------------------------
+    Private Sub btnHelp_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnHelp.Click
         Dim objHelpChapter As New HelpChapter("All", True)
         objHelpChapter.ShowHelpChapter()
     End Sub
@@ -347,7 +347,7 @@ Public Class BaseUIObject
             objFrmEndTestNotification.Show()
         End If
     End Sub
-    Private Sub AVCalc(ByVal s As String, ByVal Path As String, ByVal Pictures As String) Handles objFrmTest.AVCalc
+    Private Sub AVCalc(ByVal Q_Overview As String, ByVal Path As String, ByVal Pictures As String) Handles objFrmTest.AVCalc
         Dim objInterface As New Settings.InterfaceR
         ' The E6-B calculator is launched only when its Instl registry value is 1 and an install
         ' directory is recorded. Every other case falls back to Calc.exe with no arguments.
@@ -358,10 +358,10 @@ Public Class BaseUIObject
                 ' Quotes are stripped from each argument before it is wrapped in quotes, so no
                 ' value can split the command line. Example: "Q1", "\Data" and "img" give "Q1"
                 ' "\Data" "img", with two spaces after the first.
-                Dim PICName As String = String.Format("""{0}""  ""{1}"" ""{2}""", Replace(s, """", ""), Replace(Path, """", ""), Replace(Pictures, """", ""))
-                Dim f As String = E6BPath & "\aviaE6B.exe"
+                Dim strCmdLine As String = String.Format("""{0}""  ""{1}"" ""{2}""", Replace(Q_Overview, """", ""), Replace(Path, """", ""), Replace(Pictures, """", ""))
+                Dim strImageName As String = E6BPath & "\aviaE6B.exe"
                 ' New Byte(128) allocates 129 bytes, since 128 is the upper bound, not the length.
-                CreateProcess(f, PICName, Nothing, Nothing, _
+                CreateProcess(strImageName, strCmdLine, Nothing, Nothing, _
                 0, 0, Nothing, Nothing, New Byte(128) {}, proc)
             Else
                 CreateProcess("Calc.exe", "", Nothing, Nothing, _
