@@ -117,22 +117,22 @@ Public Class About
         ' warning. The Add order only changes the z-order.
         objPanel.Controls.Add(objLabelCopyright)
 
-        Dim objLabelCopyright2 As New CustomBox
-        With objLabelCopyright2
+        Dim objLabelEmail As New CustomBox
+        With objLabelEmail
             .Text = "Email: support@zalraro.example"
             .Font = New Font(FaceFont, 8, FontStyle.Regular)
             .ForeColor = Color.Black
             .Location = objViewProperty.TCurrentControlLocation
-            .Size = objViewProperty.ComputeControlSize(objLabelCopyright2, "Text")
+            .Size = objViewProperty.ComputeControlSize(objLabelEmail, "Text")
             .Refresh()
         End With
-        objPanel.Controls.Add(objLabelCopyright2)
+        objPanel.Controls.Add(objLabelEmail)
 
         objViewProperty.LineFeed()
 
-        Dim objLabelCopyright3 As New CLinkLabel
+        Dim objLabelWebLink As New CLinkLabel
 
-        With objLabelCopyright3
+        With objLabelWebLink
             .CText = "www.zalraro.example"
             .CFont = New Font(FaceFont, 8, FontStyle.Underline)
             ' The CLink case measures the ViewProcessor's own _Text and TFont, not the label, so
@@ -147,9 +147,9 @@ Public Class About
             .CSize = objViewProperty.ComputeControlSize(.CText.Length, "CLink")
             .Refresh()
         End With
-        RemoveHandler objLabelCopyright3.Click, AddressOf objLabelCopyright3_Clicked
-        AddHandler objLabelCopyright3.Click, AddressOf objLabelCopyright3_Clicked
-        objPanel.Controls.Add(objLabelCopyright3)
+        RemoveHandler objLabelWebLink.Click, AddressOf objLabelWebLink_Clicked
+        AddHandler objLabelWebLink.Click, AddressOf objLabelWebLink_Clicked
+        objPanel.Controls.Add(objLabelWebLink)
 
         'Size panel
         objPanel.Size = objViewProperty.TPanelSize
@@ -182,7 +182,7 @@ Public Class About
         Return True        ' Return value
 
     End Function
-    Private Sub objLabelCopyright3_Clicked(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub objLabelWebLink_Clicked(ByVal sender As Object, ByVal e As EventArgs)
         Dim objCLinkLabel As CLinkLabel = DirectCast(sender, CLinkLabel)
         Dim myProcessInfo As New ProcessInfo
         ' New Byte(128) gives 129 bytes, since VB array bounds are inclusive.

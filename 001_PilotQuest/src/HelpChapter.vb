@@ -161,27 +161,27 @@ Public Class HelpChapter
                 ' ignored.
                 processor.ComputeControlSize(10, "Spacer")
 
-                Dim Chapter1 As New CustomBox
-                With Chapter1
+                Dim LabelContents As New CustomBox
+                With LabelContents
                     .Text = "Contents"
                     .Font = New Font(FaceFont, SizeFont + 1, FontStyle.Bold)
                     .ForeColor = Color.Black
                     .Location = processor.TCurrentControlLocation
-                    .Size = processor.ComputeControlSize(Chapter1, "Overview")
+                    .Size = processor.ComputeControlSize(LabelContents, "Overview")
                     .Refresh()
                 End With
-                objPanel.Controls.Add(Chapter1)
+                objPanel.Controls.Add(LabelContents)
 
-                Dim LabelChapter5 As New CustomBox
-                With LabelChapter5
+                Dim LabelTopLine As New CustomBox
+                With LabelTopLine
                     .Text = "___________________________"
                     .Font = New Font(FaceFont, 9, FontStyle.Bold)
                     .ForeColor = Color.Black
                     .Location = processor.TCurrentControlLocation
-                    .Size = processor.ComputeControlSize(LabelChapter5, "Overview")
+                    .Size = processor.ComputeControlSize(LabelTopLine, "Overview")
                     .Refresh()
                 End With
-                objPanel.Controls.Add(LabelChapter5)
+                objPanel.Controls.Add(LabelTopLine)
 
                 processor.ComputeControlSize(2, "Spacer")
 
@@ -210,43 +210,43 @@ Public Class HelpChapter
                 Next
                 processor.LineFeed()
 
-                Dim LabelChapter6 As New CustomBox
-                With LabelChapter6
+                Dim LabelBottomLine As New CustomBox
+                With LabelBottomLine
                     .Text = "___________________________"
                     .Font = New Font(FaceFont, 9, FontStyle.Bold)
                     .ForeColor = Color.Black
                     .Location = processor.TCurrentControlLocation
-                    .Size = processor.ComputeControlSize(LabelChapter6, "Overview")
+                    .Size = processor.ComputeControlSize(LabelBottomLine, "Overview")
                     .Refresh()
                 End With
-                objPanel.Controls.Add(LabelChapter6)
+                objPanel.Controls.Add(LabelBottomLine)
 
-                Dim LabelChapter3 As New CustomBox
-                With LabelChapter3
+                Dim LabelCopyright As New CustomBox
+                With LabelCopyright
                     .Text = vbCrLf + "Copyright " + Chr(169) + " 2005 Example Software Corporation." + vbCrLf + "All rights reserved."
                     .ForeColor = Color.Black
                     .Font = New Font(FaceFont, 7, FontStyle.Regular)
                     .Location = processor.TCurrentControlLocation
-                    .Size = processor.ComputeControlSize(LabelChapter3, "Text")
+                    .Size = processor.ComputeControlSize(LabelCopyright, "Text")
                     .Refresh()
                 End With
                 processor.LineFeed()
-                objPanel.Controls.Add(LabelChapter3)
+                objPanel.Controls.Add(LabelCopyright)
 
-                Dim LabelChapter7 As New CustomBox
-                With LabelChapter7
+                Dim LabelEmail As New CustomBox
+                With LabelEmail
                     .Text = "Email: support@vendor.example"
                     .Font = New Font(FaceFont, 7, FontStyle.Regular)
                     .ForeColor = Color.Black
                     .Location = processor.TCurrentControlLocation
-                    .Size = processor.ComputeControlSize(LabelChapter7, "Text")
+                    .Size = processor.ComputeControlSize(LabelEmail, "Text")
                     .Refresh()
                 End With
-                objPanel.Controls.Add(LabelChapter7)
+                objPanel.Controls.Add(LabelEmail)
 
                 processor.LineFeed()
-                Dim LabelChapter4 As New CLinkLabel
-                With LabelChapter4
+                Dim LabelWebLink As New CLinkLabel
+                With LabelWebLink
                     .CText = "www.vendor.example"
                     .CFont = New Font(FaceFont, 7, FontStyle.Underline)
                     processor.TFont() = .CFont
@@ -257,9 +257,9 @@ Public Class HelpChapter
                     .CSize = processor.ComputeControlSize(.CText.Length, "CLink")
                     .Refresh()
                 End With
-                RemoveHandler LabelChapter4.Click, AddressOf objLabelCopyright3_Clicked
-                AddHandler LabelChapter4.Click, AddressOf objLabelCopyright3_Clicked
-                objPanel.Controls.Add(LabelChapter4)
+                RemoveHandler LabelWebLink.Click, AddressOf LabelWebLink_Clicked
+                AddHandler LabelWebLink.Click, AddressOf LabelWebLink_Clicked
+                objPanel.Controls.Add(LabelWebLink)
 
 
                 'Set the panels size & add to the Form  
@@ -326,16 +326,16 @@ Public Class HelpChapter
                 ' A chapter with no topics shows only its heading and description, with no rules
                 ' or links.
                 If objTopicsArray.Count <> 0 Then
-                    Dim objLabel5 As New CustomBox
-                    With objLabel5
+                    Dim LabelTopLine As New CustomBox
+                    With LabelTopLine
                         .Text = "___________________________"
                         .Font = New Font(FaceFont, 9, FontStyle.Bold)
                         .ForeColor = Color.Black
                         .Location = processor.TCurrentControlLocation
-                        .Size = processor.ComputeControlSize(objLabel5, "Overview")
+                        .Size = processor.ComputeControlSize(LabelTopLine, "Overview")
                         .Refresh()
                     End With
-                    objPanel.Controls.Add(objLabel5)
+                    objPanel.Controls.Add(LabelTopLine)
                     processor.ComputeControlSize(2, "Spacer")
                     For Each objTopic In objTopicsArray
                         count = count + 1
@@ -361,16 +361,16 @@ Public Class HelpChapter
                     Next
 
                     processor.LineFeed()
-                    Dim LabelTopic2 As New CustomBox
-                    With LabelTopic2
+                    Dim LabelBottomLine As New CustomBox
+                    With LabelBottomLine
                         .Text = "___________________________"
                         .Font = New Font(FaceFont, 9, FontStyle.Bold)
                         .ForeColor = Color.Black
                         .Location = processor.TCurrentControlLocation
-                        .Size = processor.ComputeControlSize(LabelTopic2, "Overview")
+                        .Size = processor.ComputeControlSize(LabelBottomLine, "Overview")
                         .Refresh()
                     End With
-                    objPanel.Controls.Add(LabelTopic2)
+                    objPanel.Controls.Add(LabelBottomLine)
                 End If
 
 
@@ -430,7 +430,7 @@ Public Class HelpChapter
         End If
     End Sub
 
-    Private Sub objLabelCopyright3_Clicked(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub LabelWebLink_Clicked(ByVal sender As Object, ByVal e As EventArgs)
         Dim objLinkLabel As CLinkLabel
         objLinkLabel = sender
         Dim pi As New ProcessInfo()
