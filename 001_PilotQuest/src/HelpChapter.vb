@@ -119,7 +119,7 @@ Public Class HelpChapter
         Dim count As Integer
 
         Dim objRectangle As Rectangle = Me.ClientRectangle
-        Dim XPosition As Integer = 0
+        Dim YIndent As Integer = 0
         count = 0
         ' The same panel is reused when the form reloads in place. Old controls are cleared and
         ' the panel is put back at the top before new ones are laid out.
@@ -138,7 +138,7 @@ Public Class HelpChapter
 
         If _HelpFlag = True Then
             If Not objChaptersArray Is Nothing Then
-                Dim processor As New ViewProcessor("T1", Me.ClientRectangle, XPosition)
+                Dim processor As New ViewProcessor("T1", Me.ClientRectangle, YIndent)
                 Dim objChapter1 As objHelpChapter
                 If objPanel Is Nothing Then
                     objPanel = New Panel
@@ -276,7 +276,7 @@ Public Class HelpChapter
                     ' Scrolling starts back at the top for the new content.
                     objScrollBar.Value = 0
                     objScrollBar.Height = objRectangle.Height
-                    objScrollBar.Top = XPosition
+                    objScrollBar.Top = YIndent
                     ' The scroll bar sits directly to the right of the panel.
                     objScrollBar.Left = objPanel.Size.Width
                     objScrollBar.Minimum = 0
@@ -297,7 +297,7 @@ Public Class HelpChapter
             End If
         Else
             If Not objTopicsArray Is Nothing Then
-                Dim processor As New ViewProcessor("T1", Me.ClientRectangle, XPosition)
+                Dim processor As New ViewProcessor("T1", Me.ClientRectangle, YIndent)
                 Dim objTopic As ObjTopic
                 If objPanel Is Nothing Then
                     objPanel = New Panel
@@ -387,7 +387,7 @@ Public Class HelpChapter
                     End If
                     objScrollBar.Value = 0
                     objScrollBar.Height = objRectangle.Height
-                    objScrollBar.Top = XPosition
+                    objScrollBar.Top = YIndent
                     objScrollBar.Left = objPanel.Size.Width
                     objScrollBar.Minimum = 0
                     objScrollBar.Maximum = objPanel.Height + 60 - Me.ClientSize.Height
@@ -435,13 +435,13 @@ Public Class HelpChapter
         objLinkLabel = sender
         Dim pi As New ProcessInfo()
 
-        Dim NamePtr As String = objLinkLabel.CText()
+        Dim strURL As String = objLinkLabel.CText()
         ' The link text is passed as the command line for iexplore.exe. In VB, New Byte(128)
         ' creates 129 bytes.
-        CreateProcess("iexplore.exe", NamePtr, IntPtr.Zero, IntPtr.Zero, 0, 0, IntPtr.Zero, IntPtr.Zero, New Byte(128) {}, pi)
+        CreateProcess("iexplore.exe", strURL, IntPtr.Zero, IntPtr.Zero, 0, 0, IntPtr.Zero, IntPtr.Zero, New Byte(128) {}, pi)
         CloseHandle(pi.Process)
         CloseHandle(pi.Thread)
-        objLinkLabel.CText() = NamePtr
+        objLinkLabel.CText() = strURL
 
     End Sub
 
