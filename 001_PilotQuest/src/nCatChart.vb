@@ -100,16 +100,16 @@ Public Class nCatChart
             Next
         Next
 
-        Dim Avg As Integer
-        Dim CatPercent As Integer
+        Dim CatSum As Integer
+        Dim ColorIndex As Integer
         Dim ncount As Integer = 0
         Dim catavg As Integer
 
         Dim CatAverage As New ArrayList
-        For Each Avg In objCatSum
+        For Each CatSum In objCatSum
             ' The division gives a fraction that CInt rounds to the nearest whole number, e.g. 250
             ' over 3 tests gives 83. A category no test had averages to 0.
-            CatAverage.Add(CInt(Avg / Math.Max(CInt(objCatCount(ncount)), 1)))
+            CatAverage.Add(CInt(CatSum / Math.Max(CInt(objCatCount(ncount)), 1)))
             ncount += 1
         Next
 
@@ -134,14 +134,14 @@ Public Class nCatChart
             M += 1
 
             If catavg >= PercentageToPass Then
-                CatPercent = 1
+                ColorIndex = 1
             Else
-                CatPercent = 0
+                ColorIndex = 0
             End If
 
             ' M starts at 1 and becomes the bar ID, which Bar_MouseDownEvent turns back into a
             ' category index with ID - 1.
-            FullSet.Add(New GraphEntity(M, M.ToString(), catavg, ColorsArray(CatPercent), CStr(catavg)))
+            FullSet.Add(New GraphEntity(M, M.ToString(), catavg, ColorsArray(ColorIndex), CStr(catavg)))
 
         Next
 
