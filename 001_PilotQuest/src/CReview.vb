@@ -244,11 +244,11 @@ Partial Public Class CReview
                 objProcessor.ComputeControlSize(10, "Spacer")
                 ' The legend is built from the strings collected in the category loop, so its
                 ' numbers match the labels beside the bars.
-                For Each tmpCatPanel As String In objTmpCatIndexList
+                For Each strCategory As String In objTmpCatIndexList
                     Dim objLbl As New Label
                     With objLbl
 
-                        .Text = tmpCatPanel
+                        .Text = strCategory
                         .Font = New Font("Tahoma", 9, FontStyle.Regular)
                         .ForeColor = Color.DimGray
                         .Location = objProcessor.TCurrentControlLocation

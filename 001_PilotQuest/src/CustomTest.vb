@@ -75,10 +75,10 @@ Public Class CustomTest
     End Sub
 
     Private Sub LoadCategories()
-        Dim BT As ArrayList = Common.objTest.CategoryList
-        If Not BT Is Nothing Then
+        Dim arlCategories As ArrayList = Common.objTest.CategoryList
+        If Not arlCategories Is Nothing Then
             With Me.lstbCategory
-                .DataSource = BT
+                .DataSource = arlCategories
                 .DisplayMember = "Description"
                 .ValueMember = "CatID"
                 .SelectedIndex = -1

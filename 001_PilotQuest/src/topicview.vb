@@ -81,7 +81,7 @@ Public Class TopicView
 #End Region
 
     Friend Function DisplayView() As Boolean
-        Dim ClientSize As Rectangle = Me.ClientRectangle
+        Dim ClientRect As Rectangle = Me.ClientRectangle
         Dim offset As Int32 = 0
         objTopicRecord = Nothing
 
@@ -150,7 +150,7 @@ Public Class TopicView
                     objScrollBar = New VScrollBar
                 End If
                 objScrollBar.Value = 0
-                objScrollBar.Height = ClientSize.Height
+                objScrollBar.Height = ClientRect.Height
                 objScrollBar.Top = offset
                 objScrollBar.Left = objPanel.Size.Width
                 objScrollBar.Minimum = 0
