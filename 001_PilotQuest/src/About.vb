@@ -53,7 +53,7 @@ Public Class About
     ''' </summary>
     Private Function DisplayView() As Boolean
         Dim objViewProperty As ViewProcessor
-        Dim DivPanelIndex As Integer = 0
+        Dim YIndent As Integer = 0
         Dim YR As Integer = 0
         Dim MyClientRect As Rectangle = Me.ClientRectangle
 
@@ -66,7 +66,7 @@ Public Class About
         If Not objScrollBar Is Nothing Then Me.Controls.Remove(objScrollBar)
 
         'Initialize object for view properties, sizes and locations of controls
-        objViewProperty = New ViewProcessor("T1", Me.ClientRectangle, DivPanelIndex)
+        objViewProperty = New ViewProcessor("T1", Me.ClientRectangle, YIndent)
         If objPanel Is Nothing Then objPanel = New Panel
 
         'Add header 
