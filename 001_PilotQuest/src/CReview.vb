@@ -26,7 +26,7 @@ Partial Public Class CReview
 
 #End Region
 
-#Region "Newly created variables"
+#Region "Events"
     Public Event TerminateTest()
     Public Event ReviewCategory()
     Public Event EndTest()
@@ -40,7 +40,7 @@ Partial Public Class CReview
     End Property
 #End Region
 
-    Private Sub TestScore_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub CReview_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         ' A failure while loading shows its message and closes the form, so the review is never
         ' shown half-built.
@@ -244,11 +244,11 @@ Partial Public Class CReview
                 objProcessor.ComputeControlSize(10, "Spacer")
                 ' The legend is built from the strings collected in the category loop, so its
                 ' numbers match the labels beside the bars.
-                For Each tmpCatPanel As String In objTmpCatIndexList
+                For Each strCategory As String In objTmpCatIndexList
                     Dim objLbl As New Label
                     With objLbl
 
-                        .Text = tmpCatPanel
+                        .Text = strCategory
                         .Font = New Font("Tahoma", 9, FontStyle.Regular)
                         .ForeColor = Color.DimGray
                         .Location = objProcessor.TCurrentControlLocation
@@ -274,7 +274,7 @@ Partial Public Class CReview
                     objScrollBar.Minimum = 0
                     ' Example: with a panel 500 high and a client area 268 high, Maximum is 500 +
                     ' 60 - 268 = 292. The extra 60 lets the panel's bottom scroll fully into view.
-                    objScrollBar.Maximum = DirectCast(objPanel.Height + 60 - Me.ClientSize.Height, Integer)
+                    objScrollBar.Maximum = objPanel.Height + 60 - Me.ClientSize.Height
                     objScrollBar.SmallChange = 10
                     objScrollBar.LargeChange = 50
                     ' Removing the handler before adding it keeps exactly one handler attached
@@ -296,7 +296,7 @@ Partial Public Class CReview
     Private Sub VScrollBar_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs)
         ' The panel's Top is 5 minus the scroll value. For example, at 0 the top is 5 and at 50 it
         ' is -45.
-        objPanel.Top = DirectCast(0 - objScrollBar.Value + 5, Integer)
+        objPanel.Top = 0 - objScrollBar.Value + 5
     End Sub
 
     Public Overloads Function ShowReview(ByVal caller As Stats)
