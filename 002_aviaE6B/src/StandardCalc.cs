@@ -477,7 +477,7 @@ this.buttonRecall.Click += new System.EventHandler(this.buttonRecall_Click);
 // 
 this.buttonStore.Location = new System.Drawing.Point(8, 40);
 this.buttonStore.Size = new System.Drawing.Size(56, 20);
-this.buttonStore.Click += new System.EventHandler(this.button10_Click);
+this.buttonStore.Click += new System.EventHandler(this.buttonStore_Click);
 // 
 // panel4
 // 
@@ -504,7 +504,7 @@ this.label1.ParentChanged+=new EventHandler(this.label1_ParentChanged_1);
 // 
 this.button10.Location = new System.Drawing.Point(8, 56);
 this.button10.Size = new System.Drawing.Size(64, 24);
-this.button10.Click += new EventHandler(this.button10_Click_1);
+this.button10.Click += new EventHandler(this.button10_Click);
 // 
 // StandardCalc
 // 
@@ -555,7 +555,7 @@ Text = "Calculator";
 		displayBox.Text = rightValue.ToString();
 	}
 
-	private void button10_Click(object sender, System.EventArgs e)
+	private void buttonStore_Click(object sender, System.EventArgs e)
 	{
 		mem.Add(EntryValue());
 		mem.FillCombo(comboBox1);
@@ -1080,7 +1080,7 @@ Text = "Calculator";
         }
 	}
 
-	private void button10_Click_1(object sender, EventArgs e)
+	private void button10_Click(object sender, EventArgs e)
 	{
 		// Only acts when the window was opened through ShowCalc. Retry tells the calling problem
 		// form that the user went back.

@@ -332,11 +332,11 @@ namespace CSharpTests
 				if (calc == null) return;
 				timer.Stop();
 				if (shown == null)
-					foreach (string b in new[] { "button2", "buttonPlus", "button3", "buttonEnter", "button10" })
+					foreach (string b in new[] { "button2", "buttonPlus", "button3", "buttonEnter", "buttonStore" })
 						Press(calc, b);
 				shown = TestDevice.Field<TextBox>(calc, "displayBox").Text;
 				items = TestDevice.Field<ComboBox>(calc, "comboBox1").Items.Count;
-				calc.BeginInvoke((Action)(() => TestDevice.Call(calc, "button10_Click_1", null, EventArgs.Empty)));
+				calc.BeginInvoke((Action)(() => TestDevice.Call(calc, "button10_Click", null, EventArgs.Empty)));
 			};
 			for (int i = 0; i < 2; i++)
 			{
@@ -357,7 +357,7 @@ namespace CSharpTests
 				foreach (char c in k)
 				{
 					int op = "+-*^=.~<CSr".IndexOf(c);
-					Press(calc, op < 0 ? "button" + c : new[] { "buttonPlus", "buttonMinus", "buttonMult", "buttonPow", "buttonEnter", "buttonDot", "buttonCHS", "buttonCE", "buttonClear", "button10", "buttonSqrt" }[op]);
+					Press(calc, op < 0 ? "button" + c : new[] { "buttonPlus", "buttonMinus", "buttonMult", "buttonPow", "buttonEnter", "buttonDot", "buttonCHS", "buttonCE", "buttonClear", "buttonStore", "buttonSqrt" }[op]);
 				}
 				return TestDevice.Field<TextBox>(calc, "displayBox").Text;
 			};
