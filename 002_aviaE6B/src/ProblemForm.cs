@@ -16,7 +16,7 @@ namespace aviaE6B
 	public class ProblemForm : ProblemFormBase
 	{
 		/// <summary>
-		/// Number of filled slots in RolingProblems and ProblemPanels. Both arrays hold 20, so at
+		/// Number of filled slots in RollingProblems and ProblemPanels. Both arrays hold 20, so at
 		/// most 20 distinct problem names can be added.
 		/// </summary>
 		private int NProblems = 0;
@@ -75,10 +75,10 @@ namespace aviaE6B
 		//calculator panel
 		private CustomButton btnCompute;
 		/// <summary>
-		/// RolingProblems[i] and ProblemPanels[i] describe the same problem; ProblemDownArrow_Click
-		/// indexes RolingProblems with the rolling panel's position.
+		/// RollingProblems[i] and ProblemPanels[i] describe the same problem; ProblemDownArrow_Click
+		/// indexes RollingProblems with the rolling panel's position.
 		/// </summary>
-		private ProblemDef[] RolingProblems;
+		private ProblemDef[] RollingProblems;
 		private RollingPanel rPanel;
 		private ChildPanel[] ProblemPanels;
 		private RollingPanel rProblemPanel;
@@ -363,7 +363,7 @@ namespace aviaE6B
 			// before any field can be clicked.
 			LoadCalculator();
 
-			RolingProblems = new ProblemDef[20];
+			RollingProblems = new ProblemDef[20];
 			ProblemPanels = new ChildPanel[20];
 			pictureBox1 = new System.Windows.Forms.PictureBox();
 
@@ -406,7 +406,7 @@ namespace aviaE6B
 			base.Dispose( disposing );
 		}
 		
-		#region Set novigation parameters
+		#region Set navigation parameters
 
 		/// <summary>
 		/// Switches the form to problemDef. The old rows are dropped, new ones are built, and
@@ -481,7 +481,7 @@ namespace aviaE6B
 				}
 				if(exist == false) 
 				{
-					RolingProblems[NProblems] = probl;
+					RollingProblems[NProblems] = probl;
 					ProblemPanels[NProblems] = new ChildPanel(new Size (248, 188), new Point (0,0), probl.Name);
 					// settings problem and show him
 					SetFields(probl, ProblemPanels[NProblems]);
@@ -495,7 +495,7 @@ namespace aviaE6B
 			}
 			else
 			{
-				RolingProblems[NProblems] = probl;
+				RollingProblems[NProblems] = probl;
 				ProblemPanels[NProblems] = new ChildPanel(new Size (248, 188), new Point (0,0), probl.Name);
 				// settings problem and show him
 				SetFields(probl, ProblemPanels[NProblems]);
@@ -610,11 +610,11 @@ namespace aviaE6B
 					textBox.Click += new EventHandler(textBox_Click);
 					textBox.BackColor = Color.WhiteSmoke;
 					
-					IndexCustomButton mesure = new IndexCustomButton(field.UnitName, problemMeasures.Count, CustomButton.bg56x19);
-					problemMeasures.Add (mesure);
-					AddResizeControlToPanel (mesure, 163, y, 56, 19, childPanel);
+					IndexCustomButton measure = new IndexCustomButton(field.UnitName, problemMeasures.Count, CustomButton.bg56x19);
+					problemMeasures.Add (measure);
+					AddResizeControlToPanel (measure, 163, y, 56, 19, childPanel);
 					
-					mesure.Click += new EventHandler(measurePanel_Click);
+					measure.Click += new EventHandler(measurePanel_Click);
 					
 					IndexCustomButton memoryButton = new IndexCustomButton("M", problemMemoryButtons.Count, CustomButton.bbg19x19);
 					problemMemoryButtons.Add (memoryButton);
@@ -685,8 +685,8 @@ namespace aviaE6B
 						textBox.setColors(Color.Green);
 					else
 						textBox.setColors(Color.Black);
-					CustomButton mesure = (CustomButton)problemMeasures[i];
-					mesure.SetText ( problem.Fields[i].UnitName);
+					CustomButton measure = (CustomButton)problemMeasures[i];
+					measure.SetText ( problem.Fields[i].UnitName);
 				}
 			} //for i
 		}
@@ -993,9 +993,9 @@ namespace aviaE6B
 		private void ProblemDownArrow_Click (object sender, EventArgs e)
 		{
 			if (this.rProblemPanel.ActiveProblem > 0)
-				SetFields(RolingProblems[(rProblemPanel.ActiveProblem - 1)]);
+				SetFields(RollingProblems[(rProblemPanel.ActiveProblem - 1)]);
 			else
-				SetFields(RolingProblems[rProblemPanel.TotalChilds - 1]);
+				SetFields(RollingProblems[rProblemPanel.TotalChilds - 1]);
 		}
 
 		/// <summary>
