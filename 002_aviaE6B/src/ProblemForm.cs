@@ -114,10 +114,10 @@ namespace aviaE6B
 		private double leftValue = 0;
 		private double memvalue = 0;
 		/// <summary>
-		/// car is 1 right after an operation, so the next digit starts a new operand. It becomes 0
-		/// once a digit has been typed, and operator buttons only compute when car is 0.
+		/// newOperand is 1 right after an operation, so the next digit starts a new operand. It becomes 0
+		/// once a digit has been typed, and operator buttons only compute when newOperand is 0.
 		/// </summary>
-		private int car = 1;
+		private int newOperand = 1;
 		/// <summary>
 		/// opValue is the pending operator: '0' means none yet, and '=' means the last key was
 		/// equals.
@@ -1180,9 +1180,9 @@ namespace aviaE6B
 				{					
 					// The first digit after an operator starts a new operand instead of extending
 					// the shown result.
-					if (opValue != '0' && car == 1)
+					if (opValue != '0' && newOperand == 1)
 					{
-						car = 0;
+						newOperand = 0;
 						currentEntry.Remove(0, currentEntry.Length);
 					}
 					// A lone "0" is replaced by a digit but kept before a decimal separator, so 0
@@ -1212,7 +1212,7 @@ namespace aviaE6B
 				{
 					// In time mode, digits and ':' are appended unparsed; the field parses the
 					// text when it is committed.
-					car = 0;
+					newOperand = 0;
 					currentEntry.Append(c);
 				}
 				this.displayBox.Text = currentEntry.ToString();
@@ -1332,7 +1332,7 @@ namespace aviaE6B
 		{
             if(ActiveDisplayIndex == -1) return;
 			// Example: 2 + 3 = gives 5, and operation stores 3 in memvalue.
-			if (car == 0)
+			if (newOperand == 0)
 			{
                 // First compute
 				if (opValue != '=')
@@ -1462,7 +1462,7 @@ namespace aviaE6B
 			rightValue = 0;
 			leftValue = 0;
 			opValue = '0';
-			car = 1;
+			newOperand = 1;
 			opValueRem = '0';
 			this.displayBox.Text = currentEntry.ToString();
 		}
@@ -1485,7 +1485,7 @@ namespace aviaE6B
 			leftValue = 0;
 			memvalue = 0;
 			opValue = '0';
-			car = 1;
+			newOperand = 1;
 			opValueRem = '0';
 		}
 
@@ -1539,7 +1539,7 @@ namespace aviaE6B
 			}
 			else if (opValue == '+')
 			{
-				if (car == 0)
+				if (newOperand == 0)
 				{
 					leftValue = operation (opValue);
 					rightValue = 0;
@@ -1554,7 +1554,7 @@ namespace aviaE6B
 						rightValue = 1;
 
 				if (opValue == '^')
-					if (car == 1)
+					if (newOperand == 1)
 						rightValue = 0;
 
 
@@ -1586,7 +1586,7 @@ namespace aviaE6B
 			}
 			else if (opValue == '-')
 			{
-				if (car == 0)
+				if (newOperand == 0)
 				{
 					leftValue = operation (opValue);
 					rightValue = 0;
@@ -1599,7 +1599,7 @@ namespace aviaE6B
 						rightValue = 1;
 				
 				if (opValue == '^')
-					if (car == 1)
+					if (newOperand == 1)
 						rightValue = 0;
 
 
@@ -1630,7 +1630,7 @@ namespace aviaE6B
 			}
 			else if (opValue == '*')
 			{
-				if (car == 0)
+				if (newOperand == 0)
 				{
 					leftValue = operation (opValue);
 					rightValue = 0;
@@ -1643,7 +1643,7 @@ namespace aviaE6B
 						rightValue = 1;
 
 				if (opValue == '^')
-					if (car == 1)
+					if (newOperand == 1)
 						rightValue = 0;
 
 
@@ -1674,7 +1674,7 @@ namespace aviaE6B
 			}
 			else if (opValue == '/')
 			{
-				if (car == 0)
+				if (newOperand == 0)
 				{
 					leftValue = operation (opValue);
 					rightValue = 0;
@@ -1687,7 +1687,7 @@ namespace aviaE6B
 						rightValue = 1;
 
 				if (opValue == '^')
-					if (car == 1)
+					if (newOperand == 1)
 						rightValue = 0;
 
 
@@ -1785,7 +1785,7 @@ namespace aviaE6B
 			}
 			else if (opValue == '^')
 			{
-				if (car == 0)
+				if (newOperand == 0)
 				{
 					leftValue = operation (opValue);
 					rightValue = 0;
@@ -1795,9 +1795,9 @@ namespace aviaE6B
 			{
 				// With no operand typed after the pending operator, 1 (for * and /) or 0 stands
 				// in for it; a typed operand is kept.
-				if (car == 1 && (opValue == '*' || opValue == '/'))
+				if (newOperand == 1 && (opValue == '*' || opValue == '/'))
 					rightValue = 1;
-				else if(car == 1 && opValue != '^')
+				else if(newOperand == 1 && opValue != '^')
 					rightValue = 0;
 
 				if (opValue != '=')
@@ -1960,7 +1960,7 @@ namespace aviaE6B
 			}
 			else if (opValue == '%')
 			{
-				if (car == 0)
+				if (newOperand == 0)
 				{
 					leftValue = operation (opValue);
 					rightValue = 0;
@@ -1968,11 +1968,11 @@ namespace aviaE6B
 			}
 			else
 			{
-				if (car == 1 && (opValue == '*' || opValue == '/'))
+				if (newOperand == 1 && (opValue == '*' || opValue == '/'))
 					rightValue = 1;
 
 				if (opValue == '^')
-					if (car == 1)
+					if (newOperand == 1)
 						rightValue = 0;
 
 
@@ -2029,7 +2029,7 @@ namespace aviaE6B
 		}
 
 		/// <summary>
-		/// Applies c to leftValue and rightValue. It then sets car to 1 and rightValue to 0, so the
+		/// Applies c to leftValue and rightValue. It then sets newOperand to 1 and rightValue to 0, so the
 		/// next digit starts a new operand.
 		/// </summary>
 		private double operation (char c)
@@ -2041,26 +2041,26 @@ namespace aviaE6B
 			switch(c)
 			{
 				case '+':
-					car = 1;
+					newOperand = 1;
 					result = leftValue + rightValue;
 					rightValue = 0;
 					return result;
 
 				case '-':
-					car = 1;
+					newOperand = 1;
 					result = leftValue - rightValue;
 					rightValue = 0;
 					return result;
 
 				case '*':
-					car = 1;
+					newOperand = 1;
 					result = leftValue * rightValue;
 					rightValue = 0;
 					return result;
 
 				// Division by 0 shows a message and gives 0.
 				case '/':
-					car = 1;
+					newOperand = 1;
 					if( rightValue != 0)
 						result = leftValue / rightValue;
 					else
@@ -2069,7 +2069,7 @@ namespace aviaE6B
 					return result;
 
 				case '^':
-					car = 1;
+					newOperand = 1;
 					result = Math.Pow (leftValue, rightValue);
 					rightValue = 0;
 					return result;
@@ -2077,18 +2077,18 @@ namespace aviaE6B
 				// Re-applies the last real operator. opValueRem is never '=', so this recursion
 				// goes only one level deep.
 				case '=':
-					car = 1;
+					newOperand = 1;
 					result = operation (opValueRem);
 					rightValue = 0;
 					return leftValue = result;
 
 				case '%':
-					car = 1;
+					newOperand = 1;
 					result = (leftValue * rightValue) / 100;
 					rightValue = 0;
 					return result;
 
-				// With no operator yet ('0'), the typed operand passes through unchanged and car
+				// With no operator yet ('0'), the typed operand passes through unchanged and newOperand
 				// is left as is.
 				default:
 					result = rightValue;

@@ -61,7 +61,7 @@ public class StandardCalc : System.Windows.Forms.Form
     private StringBuilder currentEntry;
     private double test = 0;
     // 1 set la car da sapar la ou es fait l'operation de droite
-    private int car = 1;
+    private int newOperand = 1;
     private char opValue = '0';
     private char opValueRem = '0';
     private enum AngleUnits { Degrees, Radians, Gradients }
@@ -523,14 +523,14 @@ Text = "Calculator";
 	}
 	#endregion
 	/// <summary>
-	/// With an operator pending and car at 1, the first digit clears the shown result so a new
-	/// operand starts. Later digits append because car is then 0 until operation() sets it back.
+	/// With an operator pending and newOperand at 1, the first digit clears the shown result so a new
+	/// operand starts. Later digits append because newOperand is then 0 until operation() sets it back.
 	/// </summary>
 	private void AddDigit( char c )
 	{
-		if( opValue != '0' && car==1)
+		if( opValue != '0' && newOperand==1)
 		{
-			car=0;
+			newOperand=0;
 				currentEntry.Remove( 0, currentEntry.Length );
 		}
 		currentEntry.Append( c );
@@ -627,7 +627,7 @@ Text = "Calculator";
 		rightValue = 0;
 		leftValue = 0;
 		opValue = '0';
-		car=1;
+		newOperand=1;
 		test=0;
 		opValueRem = '0';
 		displayBox.Text = currentEntry.ToString();
@@ -637,7 +637,7 @@ Text = "Calculator";
 	{
 		// Puts a leading zero in front, so ".5" is entered as "0.5", also when the point starts a
 		// new operand after an operator or '='.
-		if (rightValue==0 || (opValue != '0' && car==1))
+		if (rightValue==0 || (opValue != '0' && newOperand==1))
 		{AddDigit('0');}
 		AddDigit('.');
 	}
@@ -888,7 +888,7 @@ Text = "Calculator";
 		leftValue = rightValue;
 		opValue = '^';
 		rightValue = 0;
-		car = 1;
+		newOperand = 1;
         displayBox.Text = "0";
 	}
 
@@ -1000,7 +1000,7 @@ Text = "Calculator";
 	}
 
 	/// <summary>
-	/// Every binary case sets car to 1, so the next digit starts a fresh entry. '0' means no
+	/// Every binary case sets newOperand to 1, so the next digit starts a fresh entry. '0' means no
 	/// operator is pending, and then the typed value passes through as is.
 	/// </summary>
 	private double operation(char c)
@@ -1009,23 +1009,23 @@ Text = "Calculator";
 		switch(c)
 		{
 			case '+':
-				car=1;
+				newOperand=1;
 				return leftValue + rightValue;
 			case '-':
-				car=1;
+				newOperand=1;
 				return leftValue - rightValue;
 			case '*':
-				car=1;
+				newOperand=1;
 				return leftValue * rightValue;
 			case '/':
-				car=1;
+				newOperand=1;
 				// Double division: x/0 yields infinity or NaN rather than throwing.
 				return leftValue / rightValue;
 			case '^':
-				car=1;
+				newOperand=1;
 				return Math.Pow(leftValue, rightValue);
 			case '=':
-				car=1;
+				newOperand=1;
 				// '=' re-applies the last real operator saved by buttonEnter_Click, with the
 				// rightValue kept from before.
 				leftValue = operation( opValueRem ) ;
