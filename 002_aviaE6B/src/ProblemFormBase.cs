@@ -158,16 +158,16 @@ namespace aviaE6B {
 			// At most three non-empty names fit; a fourth throws IndexOutOfRangeException.
 			pics = new String[3];
 			char[] delimiters = new char[]{','};
-			string[] xx = mainForm.picturesstr.Split(delimiters);
+			string[] names = mainForm.picturesstr.Split(delimiters);
 			
-			foreach(String yy in xx){
+			foreach(String name in names){
 				// Empty entries are skipped, so "a,,b" gives indices 0 and 1, matching pics.
-				if(yy != ""){
-					pics[count] = yy;
+				if(name != ""){
+					pics[count] = name;
 					MenuItem mi = new IndexedMenuItem(count);
 					// Drops the last four characters, e.g. "wind.jpg" becomes "wind"; names under
 					// four characters throw.
-					mi.Text = yy.Substring(0,yy.Length - 4);
+					mi.Text = name.Substring(0,name.Length - 4);
 					mi.Click += new System.EventHandler(this.menuItemy_Click);
 					menuItem4.MenuItems.Add(mi);
 					++count;
