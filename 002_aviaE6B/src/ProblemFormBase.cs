@@ -142,12 +142,12 @@ namespace aviaE6B {
 		/// Método que inicializa el catálogo de operaciones para cada formulario.
 		/// </summary>
 		public void AddOpMenus(){
-			// The menu index equals the array position, which menuItemx_Click uses to find the
+			// The menu index equals the array position, which operationItem_Click uses to find the
 			// problem.
 			for(int i = 0;i < mainForm.problems.Length; ++i){
 				MenuItem mi = new IndexedMenuItem(i);
 				mi.Text = mainForm.problems[i].Name;
-				mi.Click += new System.EventHandler(this.menuItemx_Click);
+				mi.Click += new System.EventHandler(this.operationItem_Click);
 				menuItem2.MenuItems.Add(mi);
 			}
 		}
@@ -168,7 +168,7 @@ namespace aviaE6B {
 					// Drops the last four characters, e.g. "wind.jpg" becomes "wind"; names under
 					// four characters throw.
 					mi.Text = name.Substring(0,name.Length - 4);
-					mi.Click += new System.EventHandler(this.menuItemy_Click);
+					mi.Click += new System.EventHandler(this.imageItem_Click);
 					menuItem4.MenuItems.Add(mi);
 					++count;
 				}
@@ -191,7 +191,7 @@ namespace aviaE6B {
 			MessageBox.Show(mainForm.Question);
 		}
 
-		private void menuItemx_Click(object sender, System.EventArgs e){
+		private void operationItem_Click(object sender, System.EventArgs e){
 			IndexedMenuItem mi = (IndexedMenuItem)sender;
 			// Choosing this form's own entry only reloads its fields.
 			if(this != mainForm.problems[mi.Index].Form){
@@ -205,7 +205,7 @@ namespace aviaE6B {
 
 
 
-		private void menuItemy_Click(object sender, System.EventArgs e){
+		private void imageItem_Click(object sender, System.EventArgs e){
 			IndexedMenuItem mi = (IndexedMenuItem)sender;
 			// With no image path set, the click does nothing.
 			if(mainForm.AdditionalImagePath != ""){
