@@ -310,7 +310,7 @@ namespace aviaE6B
 		}
 		private static double PLANM_M(double[] val)
 		{
-			double D_ALT=val[0];
+			double IT=val[0];
 			double TAS=val[1];
 
 			if (TAS<30)
@@ -320,27 +320,27 @@ namespace aviaE6B
 				MessageBox.Show("TAS must be smaller than 500!");
 			// The range check and codes -605/-606 match the temperature check in PDALT_DALT,
 			// because val[0] here is the T field.
-			if(D_ALT<-50)
+			if(IT<-50)
 				return -605;
 
-			if (D_ALT>50)
+			if (IT>50)
 				return -606;
-			double A=38.967854*Math.Sqrt(D_ALT+273.15);
+			double A=38.967854*Math.Sqrt(IT+273.15);
 			return TAS/A;
 			
 		}
  
 		private static double PLANM_TAS(double[] val)
 		{
-			double D_ALT=val[0];
+			double IT=val[0];
 			double M=val[1];
 			double TAS;
-			if(D_ALT<-50)
+			if(IT<-50)
 				return -605;
 
-			if (D_ALT>50)
+			if (IT>50)
 				return -606;
-			double A=38.967854*Math.Sqrt(D_ALT+273.15);
+			double A=38.967854*Math.Sqrt(IT+273.15);
 			TAS=M*A;
 
 			if (TAS<30)
@@ -358,16 +358,16 @@ namespace aviaE6B
 		/// </summary>
 		private static double ACTUAL_M(double[] val)
 		{
-			double D_ALT=val[0];
+			double IT=val[0];
 
-			D_ALT-=Math.Pow(val[1],2)/7592;
+			IT-=Math.Pow(val[1],2)/7592;
 			double TAS=val[1];
 			if (TAS<30)
 				MessageBox.Show("TAS must be bigger than 30!");
 
 			if (TAS>500)
 				MessageBox.Show("TAS must be smaller than 500!");
-			double A=38.967854*Math.Sqrt(D_ALT+273.15);
+			double A=38.967854*Math.Sqrt(IT+273.15);
 			return TAS/A;
 		}
 		private static double ACTUAL_TAS(double[] val)
