@@ -394,33 +394,33 @@ namespace aviaE6B
 			double WDIR=val[0];
 			double WSPD=val[1];
 			double RCRS=val[2];
-			double WSPD1=val[3];
-			double RWYrumb;
+			double GS=val[3];
+			double WDIRrad;
 			double ALPHA;
-			double yg;
-			double VSVYET;
+			double WINDANGLE;
+			double TAS;
 			if (WSPD<0)
 				return -501;
 
 			if (WSPD>200)
 				return -502;
 
-			if (WSPD1<10)
+			if (GS<10)
 				return -801;
 
-			if (WSPD1>600)
+			if (GS>600)
 				return -802;
 			
-			RWYrumb=WDIR*Math.PI/180;
+			WDIRrad=WDIR*Math.PI/180;
 			ALPHA=RCRS*Math.PI/180;
-			yg=ALPHA-RWYrumb-Math.PI;
+			WINDANGLE=ALPHA-WDIRrad-Math.PI;
 			// The TAS vector is the ground vector less the wind vector, so calm wind and wind along
-			// the course give a TAS too. WSPD1 is the ground speed from field 3, limited to 10..600
+			// the course give a TAS too. GS is the ground speed from field 3, limited to 10..600
 			// (codes -801, -802).
-			VSVYET=Math.Sqrt(WSPD1*WSPD1+WSPD*WSPD-2*WSPD1*WSPD*Math.Cos(yg));
-			if(VSVYET<=WSPD)
+			TAS=Math.Sqrt(GS*GS+WSPD*WSPD-2*GS*WSPD*Math.Cos(WINDANGLE));
+			if(TAS<=WSPD)
 				MessageBox.Show("TAS should be bigger than WSPD!");
-			return VSVYET;
+			return TAS;
 
 		}
 		private static double REQTAS_HDG(double[] val)
@@ -428,28 +428,28 @@ namespace aviaE6B
 			double WDIR=val[0];
 			double WSPD=val[1];
 			double RCRS=val[2];
-			double WSPD1=val[3];
-			double RWYrumb;
+			double TAS=val[3];
+			double WDIRrad;
 			double ALPHA;
 			double SSIN;
-			double HDGlevo;
+			double HDGleft;
 			double HDGtemp;
 
-			if (WSPD1<30)
+			if (TAS<30)
 				MessageBox.Show("TAS must be bigger than 30!");
 
-			if (WSPD1>500)
+			if (TAS>500)
 				MessageBox.Show("TAS must be smaller than 500!");
 						
-			RWYrumb=WDIR*Math.PI/180;
+			WDIRrad=WDIR*Math.PI/180;
 			ALPHA=RCRS*Math.PI/180;
 			if ((ALPHA==0)&&((WDIR==0)||(WDIR==180)))
 			{
 				return 0;
 			}
-			SSIN=(WSPD*Math.Sin(-ALPHA+RWYrumb+Math.PI))/WSPD1;
-			HDGlevo=Math.Asin(SSIN);
-			HDGtemp=HDGlevo*180/Math.PI;
+			SSIN=(WSPD*Math.Sin(-ALPHA+WDIRrad+Math.PI))/TAS;
+			HDGleft=Math.Asin(SSIN);
+			HDGtemp=HDGleft*180/Math.PI;
 			if((-HDGtemp+RCRS)>360)
 			{
 				return -HDGtemp+RCRS-360;
