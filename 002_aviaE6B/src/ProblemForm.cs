@@ -1287,15 +1287,15 @@ namespace aviaE6B
 			// The minus sign counts toward the integer length: floor(-1.5) is -2, which is 2
 			// characters.
 			int vInt = (int)Math.Floor(val);
-			string clone = vInt.ToString();
-			int nintegers = clone.Length;
+			string text = vInt.ToString();
+			int nintegers = text.Length;
 			int ndecimals;
-			double faux;
+			double fraction;
 			if((val - Math.Floor(val)) != 0)
 			{
-				faux = (double)(val - Math.Floor(val));
-				clone = faux.ToString();
-				ndecimals = clone.Length - 1;
+				fraction = (double)(val - Math.Floor(val));
+				text = fraction.ToString();
+				ndecimals = text.Length - 1;
 			}
 			else
 				ndecimals = 0;
