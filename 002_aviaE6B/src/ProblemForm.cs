@@ -2233,16 +2233,16 @@ namespace aviaE6B
 		/// </summary>
 		private void MemArrowBox_MouseDown(object sender, MouseEventArgs e)
 		{
-			IndexedPictureBox bz = (IndexedPictureBox)sender;
-			bz.Image = (System.Drawing.Image)(GetBmp("resource6"));
-			bz.Refresh ();
+			IndexedPictureBox arrow = (IndexedPictureBox)sender;
+			arrow.Image = (System.Drawing.Image)(GetBmp("resource6"));
+			arrow.Refresh ();
 		}
 
 		private void MemArrowBox_MouseUp(object sender, MouseEventArgs e)
 		{
-			IndexedPictureBox bz = (IndexedPictureBox)sender;
-			bz.Image = (System.Drawing.Image)(GetBmp("resource3"));
-			bz.Refresh ();
+			IndexedPictureBox arrow = (IndexedPictureBox)sender;
+			arrow.Image = (System.Drawing.Image)(GetBmp("resource3"));
+			arrow.Refresh ();
 		}
 
 		#endregion
