@@ -25,7 +25,7 @@ namespace aviaE6B
 		private Font font = new Font(FontFamily.GenericSansSerif, 9);
 		private Brush mainBrush;
 		private const int cornerRadius = 5;
-		private const int cornerDiam = (int)cornerRadius * 2;
+		private const int cornerDiam = cornerRadius * 2;
 		private Image ImageBack = null;
 		private Image BaseImageBack = null;
 		private Color penColor = Color.Black;

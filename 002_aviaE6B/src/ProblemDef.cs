@@ -79,7 +79,7 @@ namespace aviaE6B
 		private int IndexFromField(FieldDef field)
 		{
 			for (int i = 0; i < Fields.Length; i++)
-				if ((object)Fields[i] == (object)field)
+				if (Fields[i] == field)
 					return i;
 			return -1;
 		}

@@ -544,7 +544,7 @@ namespace aviaE6B
 		{
 			pictureBox1 = new System.Windows.Forms.PictureBox();
 			this.AddResizeControlToPanel (pictureBox1, 0, 0, 248,187, childPanel);
-			this.pictureBox1.Image = (System.Drawing.Image)(GetBmp("resource2"));
+			this.pictureBox1.Image = GetBmp("resource2");
 			pictureBox1.SendToBack();
 			Graphics g = Graphics.FromImage(pictureBox1.Image);
 			Font font = new Font ("Times New Roman", 9.0f, FontStyle.Bold);
@@ -582,7 +582,7 @@ namespace aviaE6B
 					// SetMemVisibility finds a compatible memory slot.
 					problemMemoryArrowDown.Add (memArrowDown);
 					AddResizeControlToPanel (memArrowDown, x + 1, y + 1, 12, 9, childPanel);
-					memArrowDown.Image = (System.Drawing.Image)(GetBmp("resource3"));
+					memArrowDown.Image = GetBmp("resource3");
 					memArrowDown.Click += new EventHandler(MemArrowBox_Click);
 					memArrowDown.MouseDown += new MouseEventHandler(MemArrowBox_MouseDown);
 					memArrowDown.MouseUp += new MouseEventHandler(MemArrowBox_MouseUp);
@@ -595,7 +595,7 @@ namespace aviaE6B
 					// The edit arrow sits at x = 77, over the right end of the label, and is shown
 					// only for the selected row.
 					pictBox.Location = new System.Drawing.Point (77, y + 5);
-					pictBox.Image = (System.Drawing.Image)(GetBmp("resource1"));
+					pictBox.Image = GetBmp("resource1");
 					pictBox.Visible = false;
 
 					// The input box is not added through AddResizeControlToPanel. It is added
@@ -1060,7 +1060,7 @@ namespace aviaE6B
 			this.pictureBox2.Location = new Point(0, 0);
 			this.pictureBox2.Size = new System.Drawing.Size(70, 60);
 			cpanels[0].Controls.Add(pictureBox2);
-			this.pictureBox2.Image = (System.Drawing.Image)(GetBmp("resource5"));
+			this.pictureBox2.Image = GetBmp("resource5");
 			pictureBox2.SendToBack();
 			btn1perx = new CustomButton ("", CustomButton.bg1x, Color.Black);
 			btnSqrt = new CustomButton("", CustomButton.bgsqrt, Color.Black);
@@ -1293,7 +1293,7 @@ namespace aviaE6B
 			double fraction;
 			if((val - Math.Floor(val)) != 0)
 			{
-				fraction = (double)(val - Math.Floor(val));
+				fraction = val - Math.Floor(val);
 				text = fraction.ToString();
 				ndecimals = text.Length - 1;
 			}
@@ -2234,14 +2234,14 @@ namespace aviaE6B
 		private void MemArrowBox_MouseDown(object sender, MouseEventArgs e)
 		{
 			IndexedPictureBox arrow = (IndexedPictureBox)sender;
-			arrow.Image = (System.Drawing.Image)(GetBmp("resource6"));
+			arrow.Image = GetBmp("resource6");
 			arrow.Refresh ();
 		}
 
 		private void MemArrowBox_MouseUp(object sender, MouseEventArgs e)
 		{
 			IndexedPictureBox arrow = (IndexedPictureBox)sender;
-			arrow.Image = (System.Drawing.Image)(GetBmp("resource3"));
+			arrow.Image = GetBmp("resource3");
 			arrow.Refresh ();
 		}
 
