@@ -220,9 +220,8 @@ namespace aviaE6B
 		private static Bitmap GetBmp(string name)
 		{
 			ResourceManager rsc = new ResourceManager("aviaE6B.AuxiliarResources", Assembly.GetExecutingAssembly());
-			Bitmap _bmp = (Bitmap)rsc.GetObject(name); 
 
-			return _bmp;
+			return (Bitmap)rsc.GetObject(name);
 		}
 
 		/// <summary>

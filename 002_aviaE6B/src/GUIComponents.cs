@@ -156,8 +156,7 @@ namespace aviaE6B
 		/// </summary>
 		private static Bitmap GetBmp(string name) {
 			ResourceManager rm = new ResourceManager("aviaE6B.ProblemFormBase", Assembly.GetExecutingAssembly());
-			Bitmap _image = (Bitmap)rm.GetObject(name);
-			return _image;
+			return (Bitmap)rm.GetObject(name);
 		}
 		
 		/// <summary>

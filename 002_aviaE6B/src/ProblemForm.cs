@@ -978,8 +978,7 @@ namespace aviaE6B
 		private static Bitmap GetBmp(string name)
 		{
 			System.Resources.ResourceManager rm = new ResourceManager("aviaE6B.ProblemFormBase", System.Reflection.Assembly.GetExecutingAssembly());
-			Bitmap bmp = (Bitmap)rm.GetObject(name);
-			return bmp;
+			return (Bitmap)rm.GetObject(name);
 		}
 
 		#endregion
