@@ -192,9 +192,9 @@ namespace aviaE6B
 		}
 		private static double PDALT_PALT(double[] val)
 		{
-			double PALT,BARO;
+			double PALT,CORRECTION;
 			double IALT=val[0];
-			double BARO_=val[1];
+			double BARO=val[1];
 
 			if (IALT<-200)
 				return -601;
@@ -202,17 +202,17 @@ namespace aviaE6B
 			if (IALT>15000)
 				return -602;
 
-			if (BARO_<18)
+			if (BARO<18)
 				return -603;
 
-			if(BARO_>31)
+			if(BARO>31)
 				return -604;
 
-			// The correction is 0 when BARO_ equals 29.921260833740234, and then PALT = IALT.
+			// The correction is 0 when BARO equals 29.921260833740234, and then PALT = IALT.
 			// Inputs outside the ranges return codes -601 to -604. A result outside -200..15000
 			// only shows a warning and is still returned.
-			BARO=145442.203125*(1-Math.Pow(BARO_/29.921260833740234,0.19026100635528564));
-			PALT=IALT+BARO;
+			CORRECTION=145442.203125*(1-Math.Pow(BARO/29.921260833740234,0.19026100635528564));
+			PALT=IALT+CORRECTION;
 
 			if (PALT<-200)
 				MessageBox.Show("P-ALT should be bigger than -200!");
