@@ -192,9 +192,9 @@ namespace aviaE6B
 		}
 		private static double PDALT_PALT(double[] val)
 		{
-			double PALT,BARO;
+			double PALT,CORRECTION;
 			double IALT=val[0];
-			double BARO_=val[1];
+			double BARO=val[1];
 
 			if (IALT<-200)
 				return -601;
@@ -202,17 +202,17 @@ namespace aviaE6B
 			if (IALT>15000)
 				return -602;
 
-			if (BARO_<18)
+			if (BARO<18)
 				return -603;
 
-			if(BARO_>31)
+			if(BARO>31)
 				return -604;
 
-			// The correction is 0 when BARO_ equals 29.921260833740234, and then PALT = IALT.
+			// The correction is 0 when BARO equals 29.921260833740234, and then PALT = IALT.
 			// Inputs outside the ranges return codes -601 to -604. A result outside -200..15000
 			// only shows a warning and is still returned.
-			BARO=145442.203125*(1-Math.Pow(BARO_/29.921260833740234,0.19026100635528564));
-			PALT=IALT+BARO;
+			CORRECTION=145442.203125*(1-Math.Pow(BARO/29.921260833740234,0.19026100635528564));
+			PALT=IALT+CORRECTION;
 
 			if (PALT<-200)
 				MessageBox.Show("P-ALT should be bigger than -200!");
@@ -310,7 +310,7 @@ namespace aviaE6B
 		}
 		private static double PLANM_M(double[] val)
 		{
-			double D_ALT=val[0];
+			double IT=val[0];
 			double TAS=val[1];
 
 			if (TAS<30)
@@ -320,27 +320,27 @@ namespace aviaE6B
 				MessageBox.Show("TAS must be smaller than 500!");
 			// The range check and codes -605/-606 match the temperature check in PDALT_DALT,
 			// because val[0] here is the T field.
-			if(D_ALT<-50)
+			if(IT<-50)
 				return -605;
 
-			if (D_ALT>50)
+			if (IT>50)
 				return -606;
-			double A=38.967854*Math.Sqrt(D_ALT+273.15);
+			double A=38.967854*Math.Sqrt(IT+273.15);
 			return TAS/A;
 			
 		}
  
 		private static double PLANM_TAS(double[] val)
 		{
-			double D_ALT=val[0];
+			double IT=val[0];
 			double M=val[1];
 			double TAS;
-			if(D_ALT<-50)
+			if(IT<-50)
 				return -605;
 
-			if (D_ALT>50)
+			if (IT>50)
 				return -606;
-			double A=38.967854*Math.Sqrt(D_ALT+273.15);
+			double A=38.967854*Math.Sqrt(IT+273.15);
 			TAS=M*A;
 
 			if (TAS<30)
@@ -358,16 +358,16 @@ namespace aviaE6B
 		/// </summary>
 		private static double ACTUAL_M(double[] val)
 		{
-			double D_ALT=val[0];
+			double IT=val[0];
 
-			D_ALT-=Math.Pow(val[1],2)/7592;
+			IT-=Math.Pow(val[1],2)/7592;
 			double TAS=val[1];
 			if (TAS<30)
 				MessageBox.Show("TAS must be bigger than 30!");
 
 			if (TAS>500)
 				MessageBox.Show("TAS must be smaller than 500!");
-			double A=38.967854*Math.Sqrt(D_ALT+273.15);
+			double A=38.967854*Math.Sqrt(IT+273.15);
 			return TAS/A;
 		}
 		private static double ACTUAL_TAS(double[] val)
@@ -394,33 +394,33 @@ namespace aviaE6B
 			double WDIR=val[0];
 			double WSPD=val[1];
 			double RCRS=val[2];
-			double WSPD1=val[3];
-			double RWYrumb;
+			double GS=val[3];
+			double WDIRrad;
 			double ALPHA;
-			double yg;
-			double VSVYET;
+			double WINDANGLE;
+			double TAS;
 			if (WSPD<0)
 				return -501;
 
 			if (WSPD>200)
 				return -502;
 
-			if (WSPD1<10)
+			if (GS<10)
 				return -801;
 
-			if (WSPD1>600)
+			if (GS>600)
 				return -802;
 			
-			RWYrumb=WDIR*Math.PI/180;
+			WDIRrad=WDIR*Math.PI/180;
 			ALPHA=RCRS*Math.PI/180;
-			yg=ALPHA-RWYrumb-Math.PI;
+			WINDANGLE=ALPHA-WDIRrad-Math.PI;
 			// The TAS vector is the ground vector less the wind vector, so calm wind and wind along
-			// the course give a TAS too. WSPD1 is the ground speed from field 3, limited to 10..600
+			// the course give a TAS too. GS is the ground speed from field 3, limited to 10..600
 			// (codes -801, -802).
-			VSVYET=Math.Sqrt(WSPD1*WSPD1+WSPD*WSPD-2*WSPD1*WSPD*Math.Cos(yg));
-			if(VSVYET<=WSPD)
+			TAS=Math.Sqrt(GS*GS+WSPD*WSPD-2*GS*WSPD*Math.Cos(WINDANGLE));
+			if(TAS<=WSPD)
 				MessageBox.Show("TAS should be bigger than WSPD!");
-			return VSVYET;
+			return TAS;
 
 		}
 		private static double REQTAS_HDG(double[] val)
@@ -428,28 +428,28 @@ namespace aviaE6B
 			double WDIR=val[0];
 			double WSPD=val[1];
 			double RCRS=val[2];
-			double WSPD1=val[3];
-			double RWYrumb;
+			double TAS=val[3];
+			double WDIRrad;
 			double ALPHA;
 			double SSIN;
-			double HDGlevo;
+			double HDGleft;
 			double HDGtemp;
 
-			if (WSPD1<30)
+			if (TAS<30)
 				MessageBox.Show("TAS must be bigger than 30!");
 
-			if (WSPD1>500)
+			if (TAS>500)
 				MessageBox.Show("TAS must be smaller than 500!");
 						
-			RWYrumb=WDIR*Math.PI/180;
+			WDIRrad=WDIR*Math.PI/180;
 			ALPHA=RCRS*Math.PI/180;
 			if ((ALPHA==0)&&((WDIR==0)||(WDIR==180)))
 			{
 				return 0;
 			}
-			SSIN=(WSPD*Math.Sin(-ALPHA+RWYrumb+Math.PI))/WSPD1;
-			HDGlevo=Math.Asin(SSIN);
-			HDGtemp=HDGlevo*180/Math.PI;
+			SSIN=(WSPD*Math.Sin(-ALPHA+WDIRrad+Math.PI))/TAS;
+			HDGleft=Math.Asin(SSIN);
+			HDGtemp=HDGleft*180/Math.PI;
 			if((-HDGtemp+RCRS)>360)
 			{
 				return -HDGtemp+RCRS-360;

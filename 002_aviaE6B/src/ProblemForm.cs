@@ -16,7 +16,7 @@ namespace aviaE6B
 	public class ProblemForm : ProblemFormBase
 	{
 		/// <summary>
-		/// Number of filled slots in RolingProblems and ProblemPanels. Both arrays hold 20, so at
+		/// Number of filled slots in RollingProblems and ProblemPanels. Both arrays hold 20, so at
 		/// most 20 distinct problem names can be added.
 		/// </summary>
 		private int NProblems = 0;
@@ -75,10 +75,10 @@ namespace aviaE6B
 		//calculator panel
 		private CustomButton btnCompute;
 		/// <summary>
-		/// RolingProblems[i] and ProblemPanels[i] describe the same problem; ProblemDownArrow_Click
-		/// indexes RolingProblems with the rolling panel's position.
+		/// RollingProblems[i] and ProblemPanels[i] describe the same problem; ProblemDownArrow_Click
+		/// indexes RollingProblems with the rolling panel's position.
 		/// </summary>
-		private ProblemDef[] RolingProblems;
+		private ProblemDef[] RollingProblems;
 		private RollingPanel rPanel;
 		private ChildPanel[] ProblemPanels;
 		private RollingPanel rProblemPanel;
@@ -114,10 +114,10 @@ namespace aviaE6B
 		private double leftValue = 0;
 		private double memvalue = 0;
 		/// <summary>
-		/// car is 1 right after an operation, so the next digit starts a new operand. It becomes 0
-		/// once a digit has been typed, and operator buttons only compute when car is 0.
+		/// newOperand is 1 right after an operation, so the next digit starts a new operand. It becomes 0
+		/// once a digit has been typed, and operator buttons only compute when newOperand is 0.
 		/// </summary>
-		private int car = 1;
+		private int newOperand = 1;
 		/// <summary>
 		/// opValue is the pending operator: '0' means none yet, and '=' means the last key was
 		/// equals.
@@ -363,7 +363,7 @@ namespace aviaE6B
 			// before any field can be clicked.
 			LoadCalculator();
 
-			RolingProblems = new ProblemDef[20];
+			RollingProblems = new ProblemDef[20];
 			ProblemPanels = new ChildPanel[20];
 			pictureBox1 = new System.Windows.Forms.PictureBox();
 
@@ -406,7 +406,7 @@ namespace aviaE6B
 			base.Dispose( disposing );
 		}
 		
-		#region Set novigation parameters
+		#region Set navigation parameters
 
 		/// <summary>
 		/// Switches the form to problemDef. The old rows are dropped, new ones are built, and
@@ -481,7 +481,7 @@ namespace aviaE6B
 				}
 				if(exist == false) 
 				{
-					RolingProblems[NProblems] = probl;
+					RollingProblems[NProblems] = probl;
 					ProblemPanels[NProblems] = new ChildPanel(new Size (248, 188), new Point (0,0), probl.Name);
 					// settings problem and show him
 					SetFields(probl, ProblemPanels[NProblems]);
@@ -495,7 +495,7 @@ namespace aviaE6B
 			}
 			else
 			{
-				RolingProblems[NProblems] = probl;
+				RollingProblems[NProblems] = probl;
 				ProblemPanels[NProblems] = new ChildPanel(new Size (248, 188), new Point (0,0), probl.Name);
 				// settings problem and show him
 				SetFields(probl, ProblemPanels[NProblems]);
@@ -544,7 +544,7 @@ namespace aviaE6B
 		{
 			pictureBox1 = new System.Windows.Forms.PictureBox();
 			this.AddResizeControlToPanel (pictureBox1, 0, 0, 248,187, childPanel);
-			this.pictureBox1.Image = (System.Drawing.Image)(GetBmp("resource2"));
+			this.pictureBox1.Image = GetBmp("resource2");
 			pictureBox1.SendToBack();
 			Graphics g = Graphics.FromImage(pictureBox1.Image);
 			Font font = new Font ("Times New Roman", 9.0f, FontStyle.Bold);
@@ -582,7 +582,7 @@ namespace aviaE6B
 					// SetMemVisibility finds a compatible memory slot.
 					problemMemoryArrowDown.Add (memArrowDown);
 					AddResizeControlToPanel (memArrowDown, x + 1, y + 1, 12, 9, childPanel);
-					memArrowDown.Image = (System.Drawing.Image)(GetBmp("resource3"));
+					memArrowDown.Image = GetBmp("resource3");
 					memArrowDown.Click += new EventHandler(MemArrowBox_Click);
 					memArrowDown.MouseDown += new MouseEventHandler(MemArrowBox_MouseDown);
 					memArrowDown.MouseUp += new MouseEventHandler(MemArrowBox_MouseUp);
@@ -595,7 +595,7 @@ namespace aviaE6B
 					// The edit arrow sits at x = 77, over the right end of the label, and is shown
 					// only for the selected row.
 					pictBox.Location = new System.Drawing.Point (77, y + 5);
-					pictBox.Image = (System.Drawing.Image)(GetBmp("resource1"));
+					pictBox.Image = GetBmp("resource1");
 					pictBox.Visible = false;
 
 					// The input box is not added through AddResizeControlToPanel. It is added
@@ -610,11 +610,11 @@ namespace aviaE6B
 					textBox.Click += new EventHandler(textBox_Click);
 					textBox.BackColor = Color.WhiteSmoke;
 					
-					IndexCustomButton mesure = new IndexCustomButton(field.UnitName, problemMeasures.Count, CustomButton.bg56x19);
-					problemMeasures.Add (mesure);
-					AddResizeControlToPanel (mesure, 163, y, 56, 19, childPanel);
+					IndexCustomButton measure = new IndexCustomButton(field.UnitName, problemMeasures.Count, CustomButton.bg56x19);
+					problemMeasures.Add (measure);
+					AddResizeControlToPanel (measure, 163, y, 56, 19, childPanel);
 					
-					mesure.Click += new EventHandler(measurePanel_Click);
+					measure.Click += new EventHandler(measurePanel_Click);
 					
 					IndexCustomButton memoryButton = new IndexCustomButton("M", problemMemoryButtons.Count, CustomButton.bbg19x19);
 					problemMemoryButtons.Add (memoryButton);
@@ -685,8 +685,8 @@ namespace aviaE6B
 						textBox.setColors(Color.Green);
 					else
 						textBox.setColors(Color.Black);
-					CustomButton mesure = (CustomButton)problemMeasures[i];
-					mesure.SetText ( problem.Fields[i].UnitName);
+					CustomButton measure = (CustomButton)problemMeasures[i];
+					measure.SetText ( problem.Fields[i].UnitName);
 				}
 			} //for i
 		}
@@ -978,8 +978,7 @@ namespace aviaE6B
 		private static Bitmap GetBmp(string name)
 		{
 			System.Resources.ResourceManager rm = new ResourceManager("aviaE6B.ProblemFormBase", System.Reflection.Assembly.GetExecutingAssembly());
-			Bitmap bmp = (Bitmap)rm.GetObject(name);
-			return bmp;
+			return (Bitmap)rm.GetObject(name);
 		}
 
 		#endregion
@@ -993,9 +992,9 @@ namespace aviaE6B
 		private void ProblemDownArrow_Click (object sender, EventArgs e)
 		{
 			if (this.rProblemPanel.ActiveProblem > 0)
-				SetFields(RolingProblems[(rProblemPanel.ActiveProblem - 1)]);
+				SetFields(RollingProblems[(rProblemPanel.ActiveProblem - 1)]);
 			else
-				SetFields(RolingProblems[rProblemPanel.TotalChilds - 1]);
+				SetFields(RollingProblems[rProblemPanel.TotalChilds - 1]);
 		}
 
 		/// <summary>
@@ -1060,7 +1059,7 @@ namespace aviaE6B
 			this.pictureBox2.Location = new Point(0, 0);
 			this.pictureBox2.Size = new System.Drawing.Size(70, 60);
 			cpanels[0].Controls.Add(pictureBox2);
-			this.pictureBox2.Image = (System.Drawing.Image)(GetBmp("resource5"));
+			this.pictureBox2.Image = GetBmp("resource5");
 			pictureBox2.SendToBack();
 			btn1perx = new CustomButton ("", CustomButton.bg1x, Color.Black);
 			btnSqrt = new CustomButton("", CustomButton.bgsqrt, Color.Black);
@@ -1180,9 +1179,9 @@ namespace aviaE6B
 				{					
 					// The first digit after an operator starts a new operand instead of extending
 					// the shown result.
-					if (opValue != '0' && car == 1)
+					if (opValue != '0' && newOperand == 1)
 					{
-						car = 0;
+						newOperand = 0;
 						currentEntry.Remove(0, currentEntry.Length);
 					}
 					// A lone "0" is replaced by a digit but kept before a decimal separator, so 0
@@ -1212,7 +1211,7 @@ namespace aviaE6B
 				{
 					// In time mode, digits and ':' are appended unparsed; the field parses the
 					// text when it is committed.
-					car = 0;
+					newOperand = 0;
 					currentEntry.Append(c);
 				}
 				this.displayBox.Text = currentEntry.ToString();
@@ -1287,15 +1286,15 @@ namespace aviaE6B
 			// The minus sign counts toward the integer length: floor(-1.5) is -2, which is 2
 			// characters.
 			int vInt = (int)Math.Floor(val);
-			string clone = vInt.ToString();
-			int nintegers = clone.Length;
+			string text = vInt.ToString();
+			int nintegers = text.Length;
 			int ndecimals;
-			double faux;
+			double fraction;
 			if((val - Math.Floor(val)) != 0)
 			{
-				faux = (double)(val - Math.Floor(val));
-				clone = faux.ToString();
-				ndecimals = clone.Length - 1;
+				fraction = val - Math.Floor(val);
+				text = fraction.ToString();
+				ndecimals = text.Length - 1;
 			}
 			else
 				ndecimals = 0;
@@ -1332,7 +1331,7 @@ namespace aviaE6B
 		{
             if(ActiveDisplayIndex == -1) return;
 			// Example: 2 + 3 = gives 5, and operation stores 3 in memvalue.
-			if (car == 0)
+			if (newOperand == 0)
 			{
                 // First compute
 				if (opValue != '=')
@@ -1462,7 +1461,7 @@ namespace aviaE6B
 			rightValue = 0;
 			leftValue = 0;
 			opValue = '0';
-			car = 1;
+			newOperand = 1;
 			opValueRem = '0';
 			this.displayBox.Text = currentEntry.ToString();
 		}
@@ -1485,7 +1484,7 @@ namespace aviaE6B
 			leftValue = 0;
 			memvalue = 0;
 			opValue = '0';
-			car = 1;
+			newOperand = 1;
 			opValueRem = '0';
 		}
 
@@ -1539,7 +1538,7 @@ namespace aviaE6B
 			}
 			else if (opValue == '+')
 			{
-				if (car == 0)
+				if (newOperand == 0)
 				{
 					leftValue = operation (opValue);
 					rightValue = 0;
@@ -1554,7 +1553,7 @@ namespace aviaE6B
 						rightValue = 1;
 
 				if (opValue == '^')
-					if (car == 1)
+					if (newOperand == 1)
 						rightValue = 0;
 
 
@@ -1586,7 +1585,7 @@ namespace aviaE6B
 			}
 			else if (opValue == '-')
 			{
-				if (car == 0)
+				if (newOperand == 0)
 				{
 					leftValue = operation (opValue);
 					rightValue = 0;
@@ -1599,7 +1598,7 @@ namespace aviaE6B
 						rightValue = 1;
 				
 				if (opValue == '^')
-					if (car == 1)
+					if (newOperand == 1)
 						rightValue = 0;
 
 
@@ -1630,7 +1629,7 @@ namespace aviaE6B
 			}
 			else if (opValue == '*')
 			{
-				if (car == 0)
+				if (newOperand == 0)
 				{
 					leftValue = operation (opValue);
 					rightValue = 0;
@@ -1643,7 +1642,7 @@ namespace aviaE6B
 						rightValue = 1;
 
 				if (opValue == '^')
-					if (car == 1)
+					if (newOperand == 1)
 						rightValue = 0;
 
 
@@ -1674,7 +1673,7 @@ namespace aviaE6B
 			}
 			else if (opValue == '/')
 			{
-				if (car == 0)
+				if (newOperand == 0)
 				{
 					leftValue = operation (opValue);
 					rightValue = 0;
@@ -1687,7 +1686,7 @@ namespace aviaE6B
 						rightValue = 1;
 
 				if (opValue == '^')
-					if (car == 1)
+					if (newOperand == 1)
 						rightValue = 0;
 
 
@@ -1785,7 +1784,7 @@ namespace aviaE6B
 			}
 			else if (opValue == '^')
 			{
-				if (car == 0)
+				if (newOperand == 0)
 				{
 					leftValue = operation (opValue);
 					rightValue = 0;
@@ -1795,9 +1794,9 @@ namespace aviaE6B
 			{
 				// With no operand typed after the pending operator, 1 (for * and /) or 0 stands
 				// in for it; a typed operand is kept.
-				if (car == 1 && (opValue == '*' || opValue == '/'))
+				if (newOperand == 1 && (opValue == '*' || opValue == '/'))
 					rightValue = 1;
-				else if(car == 1 && opValue != '^')
+				else if(newOperand == 1 && opValue != '^')
 					rightValue = 0;
 
 				if (opValue != '=')
@@ -1960,7 +1959,7 @@ namespace aviaE6B
 			}
 			else if (opValue == '%')
 			{
-				if (car == 0)
+				if (newOperand == 0)
 				{
 					leftValue = operation (opValue);
 					rightValue = 0;
@@ -1968,11 +1967,11 @@ namespace aviaE6B
 			}
 			else
 			{
-				if (car == 1 && (opValue == '*' || opValue == '/'))
+				if (newOperand == 1 && (opValue == '*' || opValue == '/'))
 					rightValue = 1;
 
 				if (opValue == '^')
-					if (car == 1)
+					if (newOperand == 1)
 						rightValue = 0;
 
 
@@ -2029,7 +2028,7 @@ namespace aviaE6B
 		}
 
 		/// <summary>
-		/// Applies c to leftValue and rightValue. It then sets car to 1 and rightValue to 0, so the
+		/// Applies c to leftValue and rightValue. It then sets newOperand to 1 and rightValue to 0, so the
 		/// next digit starts a new operand.
 		/// </summary>
 		private double operation (char c)
@@ -2041,26 +2040,26 @@ namespace aviaE6B
 			switch(c)
 			{
 				case '+':
-					car = 1;
+					newOperand = 1;
 					result = leftValue + rightValue;
 					rightValue = 0;
 					return result;
 
 				case '-':
-					car = 1;
+					newOperand = 1;
 					result = leftValue - rightValue;
 					rightValue = 0;
 					return result;
 
 				case '*':
-					car = 1;
+					newOperand = 1;
 					result = leftValue * rightValue;
 					rightValue = 0;
 					return result;
 
 				// Division by 0 shows a message and gives 0.
 				case '/':
-					car = 1;
+					newOperand = 1;
 					if( rightValue != 0)
 						result = leftValue / rightValue;
 					else
@@ -2069,7 +2068,7 @@ namespace aviaE6B
 					return result;
 
 				case '^':
-					car = 1;
+					newOperand = 1;
 					result = Math.Pow (leftValue, rightValue);
 					rightValue = 0;
 					return result;
@@ -2077,18 +2076,18 @@ namespace aviaE6B
 				// Re-applies the last real operator. opValueRem is never '=', so this recursion
 				// goes only one level deep.
 				case '=':
-					car = 1;
+					newOperand = 1;
 					result = operation (opValueRem);
 					rightValue = 0;
 					return leftValue = result;
 
 				case '%':
-					car = 1;
+					newOperand = 1;
 					result = (leftValue * rightValue) / 100;
 					rightValue = 0;
 					return result;
 
-				// With no operator yet ('0'), the typed operand passes through unchanged and car
+				// With no operator yet ('0'), the typed operand passes through unchanged and newOperand
 				// is left as is.
 				default:
 					result = rightValue;
@@ -2233,16 +2232,16 @@ namespace aviaE6B
 		/// </summary>
 		private void MemArrowBox_MouseDown(object sender, MouseEventArgs e)
 		{
-			IndexedPictureBox bz = (IndexedPictureBox)sender;
-			bz.Image = (System.Drawing.Image)(GetBmp("resource6"));
-			bz.Refresh ();
+			IndexedPictureBox arrow = (IndexedPictureBox)sender;
+			arrow.Image = GetBmp("resource6");
+			arrow.Refresh ();
 		}
 
 		private void MemArrowBox_MouseUp(object sender, MouseEventArgs e)
 		{
-			IndexedPictureBox bz = (IndexedPictureBox)sender;
-			bz.Image = (System.Drawing.Image)(GetBmp("resource3"));
-			bz.Refresh ();
+			IndexedPictureBox arrow = (IndexedPictureBox)sender;
+			arrow.Image = GetBmp("resource3");
+			arrow.Refresh ();
 		}
 
 		#endregion
