@@ -434,9 +434,12 @@ namespace aviaE6B
 				arrow.Parent.Controls.Remove (arrow);
 			problemArrows.Clear ();
 
-			foreach (Control inputBox in problemInputs)
+			// The boxes leave problemInputs before their panel: the box that has the focus is
+			// validated as it goes, and OnValidating leaves a box of a replaced problem alone.
+			ArrayList oldInputs = problemInputs;
+			problemInputs = new ArrayList ();
+			foreach (Control inputBox in oldInputs)
 				inputBox.Parent.Controls.Remove (inputBox);
-			problemInputs.Clear ();
 
 			foreach (Control measureBox in problemMeasures)
 				measureBox.Parent.Controls.Remove (measureBox);

@@ -275,6 +275,21 @@ namespace CSharpTests
 		}
 
 		[Fact]
+		public void OperationsMenu_LeavesTheBoxBeingEditedWithTheProblemItLeaves()
+		{
+			var av = new AVCalculator("", "", "", 0);
+			ProblemForm form = Open(av, "REQ TAS");
+			form.Show();
+			Tap(Box(form, 0));
+			Tap(TestDevice.Field<CustomButton>(form, Key('9')));
+			MenuItem operations = form.Menu.MenuItems.Cast<MenuItem>().First(m => m.Text == "Operations");
+			operations.MenuItems.Cast<MenuItem>().First(m => m.Text == "DIST FLN").PerformClick();
+			form.Hide();
+			Assert.Equal("DIST FLN", TestDevice.Field<ProblemDef>(form, "problem").Name);
+			Assert.Equal(new[] { "", "", "" }, Enumerable.Range(0, 3).Select(row => Box(form, row).Text));
+		}
+
+		[Fact]
 		public void RollingPanel_ShowsOnePanelAndCyclesOnItsButton()
 		{
 			var panels = new ChildPanel[4];
